@@ -94,7 +94,7 @@ FilesOK:
         '   possible text string.  Note that System.Math.Round is used in conversion 
         '   operations to enforce normal rounding
         '   procedures.
-        If ReadTextFile_List(Application.StartupPath & "\" & "TimeZones.txt", listTimeZones) Then
+        If ReadTextFile_List(Application.StartupPath & "\" & "Timezones.txt", listTimeZones) Then
             g = Me.CreateGraphics()
             For Each sIn As String In listTimeZones
                 sTemp = Split(sIn, ",")

@@ -55,7 +55,7 @@ Partial Public Class AIFP
                 End If
                 ' The progress total counts every airport, aircraft and flight plan, and each item
                 ' advances it by one.
-                NewProgressBar(listAP_temp.Count + listAC_temp.Count + listFP_temp.Count, s1, "FP file load")
+                ProgressBar.NewProgressBar_1(listAP_temp.Count + listAC_temp.Count + listFP_temp.Count, s1, "FP file load")
                 ParseFilePath(sTrafficPath, sLastTfcFileDir, Nothing, Nothing)
                 sCurrentTrafficFile = sTrafficPath
                 SetTitleBar(sTrafficPath, bAppend)
@@ -64,7 +64,7 @@ Partial Public Class AIFP
                     If Not AddToList_AP(item, s2, True) Then
                         ReportAPIssues(sReport, item, s2)
                     End If
-                    IncProgressBar(1)
+                    ProgressBar.IncProgressBar_1(1)
                     If bAbort Then Exit For
                 Next
                 If Not bAbort Then
@@ -74,7 +74,7 @@ Partial Public Class AIFP
                     For Each item As ACListItem In listAC_temp
                         s2 = AddToList_AC(item)
                         If s2 <> "" Then ReportACIssues(sReport, item, s2)
-                        IncProgressBar(1)
+                        ProgressBar.IncProgressBar_1(1)
                         If bAbort Then
                             Exit For
                         End If
@@ -84,7 +84,7 @@ Partial Public Class AIFP
                     s2 = AddToList_FP(listFP_temp(i), listUsedACs, listUsedAPs)
                     ' i + 1 reports flight plans by 1-based position in the traffic file.
                     If s2 <> "" Then ReportFPIssues(sReport, i + 1, s2)
-                    IncProgressBar(1)
+                    ProgressBar.IncProgressBar_1(1)
                     If bAbort Then
                         Exit For
                     End If
@@ -151,7 +151,7 @@ Partial Public Class AIFP
                 If s2 <> "" Then sReport += MsgNewLine(iLine, "Flight Plan ") & s2
             End If
             ' Progress advances by characters read, not by one per line.
-            IncProgressBar(s1.Length)
+            ProgressBar.IncProgressBar_1(s1.Length)
             If bAbort Then
                 Exit For
             End If
@@ -196,7 +196,7 @@ Partial Public Class AIFP
                 ' reported with the parser's message.
                 If Not FileLineToListItem_AP(s3, ap_temp, s2) OrElse Not AddToList_AP(ap_temp, s2, True) Then ReportAPIssues(sErrMsg, ap_temp, s2)
             End If
-            IncProgressBar(s3.Length)
+            ProgressBar.IncProgressBar_1(s3.Length)
             If bAbort Then
                 Exit For
             End If
@@ -240,7 +240,7 @@ Partial Public Class AIFP
                 End If
                 If s2 <> "" Then ReportACIssues(sErrMsg, ac_temp, s2)
             End If
-            IncProgressBar(s3.Length)
+            ProgressBar.IncProgressBar_1(s3.Length)
             If bAbort Then
                 Exit For
             End If
@@ -355,7 +355,7 @@ Partial Public Class AIFP
         Dim fp As New FPListItem
         Dim line As String
         Dim sErrMsg As String = ""
-        NewProgressBar(lbFP.Items.Count, "Converting flight plans for FSX", "Convert")
+        ProgressBar.NewProgressBar_1(lbFP.Items.Count, "Converting flight plans for FSX", "Convert")
         ' The list is kept in single-select mode while items are replaced, and multi-select is
         ' restored afterwards.
         lbFP.SelectionMode = SelectionMode.One
@@ -371,12 +371,12 @@ Partial Public Class AIFP
                 PutItemIntoList_FP(fp, i)
 
             End If
-            IncProgressBar(1)
+            ProgressBar.IncProgressBar_1(1)
             If bAbort Then
                 Exit Sub
             End If
         Next
-        CloseProgressBar()
+        ProgressBar.CloseProgressBar_1()
         lbFP.EndUpdate()
         lbFP.SelectionMode = SelectionMode.MultiExtended
         ListMissingACsAndAPs(Nothing, usedAPs, Nothing, sMissingAPs)
@@ -523,7 +523,7 @@ Partial Public Class AIFP
         Dim apCode As String
         Dim sReport As String = ""
         Dim bIsError As Boolean = False
-        NewProgressBar(lbFP.Items.Count + lbAP.Items.Count + cbAC.Items.Count, "Validating data", "List save")
+        ProgressBar.NewProgressBar_1(lbFP.Items.Count + lbAP.Items.Count + cbAC.Items.Count, "Validating data", "List save")
         Dim listAC_Used As New List(Of Integer)
         Dim listAP_Used As New List(Of String)
         Dim fp As FPListItem
@@ -542,7 +542,7 @@ Partial Public Class AIFP
                     If Not fp.Valid Then bIsError = True
                 End If
             End If
-            IncProgressBar(1)
+            ProgressBar.IncProgressBar_1(1)
             If bAbort Then
                 Exit For
             End If
@@ -568,7 +568,7 @@ Partial Public Class AIFP
                 s2 = " is not in the Aircraft List"
             End If
             If s2 <> "" Then sReport &= vbCrLf & "AC#" & acRefNo & s2
-            IncProgressBar(1)
+            ProgressBar.IncProgressBar_1(1)
             If bAbort Then
                 Exit For
             End If
@@ -586,7 +586,7 @@ Partial Public Class AIFP
                     bIsError = True
                 End If
             End If
-            IncProgressBar(1)
+            ProgressBar.IncProgressBar_1(1)
             If bAbort Then Exit For
         Next
         If Not bAbort Then
@@ -616,7 +616,7 @@ Partial Public Class AIFP
         Else
             ValidateListsForSave = False
         End If
-        CloseProgressBar()
+        ProgressBar.CloseProgressBar_1()
     End Function
 
     Public Function SaveToFile(ByVal sPath As String, _
@@ -710,7 +710,7 @@ Partial Public Class AIFP
             WriteTextFile_List(sFileACRootName, lines)
         End If
         SaveToFile = Not bAbort
-        MsgBox_NonModal("File-set saved", MsgBoxStyle.OkOnly, CONFIRM_MSG_DURATION, False)
+        MessageBox_NonModal.MsgBox_NonModal("File-set saved", MsgBoxStyle.OkOnly, CONFIRM_MSG_DURATION, False)
     End Function
 
 #End Region

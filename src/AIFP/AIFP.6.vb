@@ -538,7 +538,7 @@ NoPath:
 
     Private Sub mnuFile_TrafficFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
         mnuFile_ValidateFiles.Click, mnuFile_FindFS9Files.Click
-        TrafficFiles.Open(sender)
+        TrafficFiles.ProcessTrafficFiles(sender)
     End Sub
 
     Private Sub mnuFile_Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

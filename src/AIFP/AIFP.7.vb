@@ -171,7 +171,7 @@ Partial Public Class AIFP
 
     Private Sub mnuAC_FindAC_Click(sender As Object, e As EventArgs) Handles mnuAC_FindACInTraffic.Click
         If (cbAC.SelectedIndex <> -1) Then
-            TrafficFiles.FindAircraft(sender)                           ' find traffic files by selected a/c type
+            TrafficFiles.ProcessTrafficFiles(sender)                           ' find traffic files by selected a/c type
         Else
             MsgBox("No aircraft selected.")
         End If

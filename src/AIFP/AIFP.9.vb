@@ -20,6 +20,16 @@ Partial Public Class AIFP
     ''' </summary>
     Public Const INVALID_ALT As Integer = -1000
     Public Const INVALID_TIME As Integer = -2500
+    Public Const WEEK_IN_MINUTES As Integer = 10080
+    Public Const MINS_DAY As Integer = 1440
+    Public Const MINS_HOUR As Integer = 60
+    Public Const LONG_MSG_LENGTH As Integer = 256
+    ''' <summary>
+    ''' The text LGListItem.ToString gives an empty leg.
+    ''' </summary>
+    Public Const EMPTY_LIST_ITEM As String = "   "
+
+    Public listEntriesToIgnore_AP As New List(Of String)
 
 #Region "AIRPORT LIST"
 

@@ -199,7 +199,7 @@ Public Class CollectAirports
                     Next 'sFolder
                     ' Stock entries are appended unsorted. This sort has to come before updates
                     ' and add-ons, which binary-search the list.
-                    listAirportData.Sort(New AsciiCompare)
+                    listAirportData.Sort(New AIFP.AsciiCompare)
                 Catch ex As Exception
                     MsgBox("Unable to collect " & sVer & " stock airports." & vbCrLf & ex.Message)
                     bError = True
@@ -254,7 +254,7 @@ Public Class CollectAirports
             Next
             ' The list is sorted again after the layout change, because records now begin with
             ' ICAO instead of country and later merges search on ICAO.
-            listAirportData.Sort(New AsciiCompare)
+            listAirportData.Sort(New AIFP.AsciiCompare)
             Return True
         End If
         Return False
@@ -667,7 +667,7 @@ Public Class CollectAirports
                     ' complement of the insertion point and 0 - r - 1 turns it back into an index.
                     ' An existing record for the same ICAO is expected at that index, and the
                     ' StartsWith test confirms it.
-                    iIndex = 0 - (listAirportData.BinarySearch(aData(BASE_ICAO), New AsciiCompare)) - 1
+                    iIndex = 0 - (listAirportData.BinarySearch(aData(BASE_ICAO), New AIFP.AsciiCompare)) - 1
                     If iIndex < listAirportData.Count Then
                         'insert addon before current entry
                         'assure that the current entry is not the inserted entry
@@ -739,7 +739,7 @@ Public Class CollectAirports
                 listChg_FS9.Add(VarFiles.ReadLine())
             End While
             VarFiles.Close()
-            listChg_FS9.Sort(New AsciiCompare)
+            listChg_FS9.Sort(New AIFP.AsciiCompare)
 
             VarFiles = My.Computer.FileSystem.OpenTextFieldParser(Application.StartupPath & "\ICAO-IATA.dat")
             While Not VarFiles.EndOfData
@@ -789,7 +789,7 @@ Public Class CollectAirports
                     sSearch = aAirportlist(APLIST_ICAO) & ","
                     ' FS9Chg_AIFP.txt lines read "ICAO,value". For an FS9-only airport, the text
                     ' after the first comma replaces the "*" FS9 flag.
-                    iIndex = 0 - (listChg_FS9.BinarySearch(sSearch, New AsciiCompare)) - 1
+                    iIndex = 0 - (listChg_FS9.BinarySearch(sSearch, New AIFP.AsciiCompare)) - 1
                     If iIndex < listChg_FS9.Count Then
                         sLine = listChg_FS9(iIndex)
                         If sLine.StartsWith(sSearch, StringComparison.InvariantCultureIgnoreCase) Then
@@ -803,7 +803,7 @@ Public Class CollectAirports
                 sSearch = aAirportlist(APLIST_ICAO) & ","
                 ' ICAO-IATA.dat is searched without being sorted here, so the file must already be
                 ' in AsciiCompare order. The text after the first comma becomes the IATA code.
-                iIndex = 0 - listICAO_IATA.BinarySearch(sSearch, New AsciiCompare) - 1
+                iIndex = 0 - listICAO_IATA.BinarySearch(sSearch, New AIFP.AsciiCompare) - 1
                 If iIndex < listICAO_IATA.Count Then
                     sLine = listICAO_IATA(iIndex)
                     If sLine.StartsWith(sSearch, StringComparison.InvariantCultureIgnoreCase) Then

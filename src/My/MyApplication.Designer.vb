@@ -13,7 +13,7 @@ Namespace My
 
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = Global.My.Forms.FlightPlanner
+            Me.MainForm = Global.My.Forms.AIFP
         End Sub
     End Class
 End Namespace

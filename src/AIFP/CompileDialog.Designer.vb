@@ -1,4 +1,4 @@
-Namespace AI_Flight_Planner
+Namespace AIFP
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class CompileDialog
     Inherits System.Windows.Forms.Form

@@ -1,48 +1,57 @@
-Namespace AI_Flight_Planner
+Namespace AIFP
 ''' <summary>
 ''' Saves the current flight plans and compiles them into a traffic file, remembering the settings
 ''' so a later "compile again" can repeat them without input.
 ''' </summary>
 Public Class CompileDialog
-    Public myCaller As FlightPlanner
+    Public Shared sLastCompile_FPPath As String = ""
+    Public Shared sLastCompile_FSVer As String = ""
+    Public Shared sLastCompile_Dir As String = ""
+    Public Shared bLastCompile_Suffix As Boolean = False
     Private sCompileDir As String = ""
+
+    Public Shared Sub Open()
+        Dim compileDlg As New CompileDialog
+        compileDlg.ShowDialog()
+        compileDlg.Dispose()
+    End Sub
 
     Private Sub Compile_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Compile again: reuse the last path, version and suffix, then close without waiting for
         ' the user.
-        If FlightPlanner.bCompileAgain AndAlso FlightPlanner.sLastCompile_FPPath <> "" Then
-            sCompileDir = FlightPlanner.sLastCompile_Dir
-            Compile(FlightPlanner.sLastCompile_FPPath, FlightPlanner.sLastCompile_FSVer = "FSX", FlightPlanner.bLastCompile_Suffix)
+        If AIFP.bCompileAgain AndAlso sLastCompile_FPPath <> "" Then
+            sCompileDir = sLastCompile_Dir
+            Compile(sLastCompile_FPPath, sLastCompile_FSVer = "FSX", bLastCompile_Suffix)
             Me.Close()
         Else
-            sCompileDir = FlightPlanner.sLastCompile_Dir
-            If sCompileDir = "" Then sCompileDir = FlightPlanner.sLastTfcFileDir
-            If sCompileDir <> "" AndAlso FlightPlanner.sLastFileLoaded <> "" Then
+            sCompileDir = sLastCompile_Dir
+            If sCompileDir = "" Then sCompileDir = AIFP.sLastTfcFileDir
+            If sCompileDir <> "" AndAlso AIFP.sLastFileLoaded <> "" Then
                 Dim str As String
-                If FlightPlanner.sLastFileLoaded.ToLower.EndsWith(".bgl") Then
+                If AIFP.sLastFileLoaded.ToLower.EndsWith(".bgl") Then
                     str = "Traffic"
                 Else
                     str = "Flightplans"
                 End If
-                Dim sFN As String = FlightPlanner.UniquePartOfFilename(FlightPlanner.sLastFileLoaded, str, False)
+                Dim sFN As String = UniquePartOfFilename(AIFP.sLastFileLoaded, str, False)
                 If sFN <> "" Then tbFile.Text = sCompileDir & "\Traffic" & sFN & ".bgl"
             End If
             ' Use the main window's choice only when exactly one version is ticked there;
             ' otherwise fall back to the last compile.
-            If FlightPlanner.chkFS9.Checked Xor FlightPlanner.chkFSX.Checked Then
-                rbFS9.Checked = FlightPlanner.chkFS9.Checked
-                rbFSX.Checked = FlightPlanner.chkFSX.Checked
+            If AIFP.chkVer_FS9.Checked Xor AIFP.chkVer_FSX.Checked Then
+                rbFS9.Checked = AIFP.chkVer_FS9.Checked
+                rbFSX.Checked = AIFP.chkVer_FSX.Checked
             Else
-                rbFS9.Checked = FlightPlanner.sLastCompile_FSVer = "FS9"
-                rbFSX.Checked = FlightPlanner.sLastCompile_FSVer = "FSX"
+                rbFS9.Checked = sLastCompile_FSVer = "FS9"
+                rbFSX.Checked = sLastCompile_FSVer = "FSX"
             End If
-            Me.chkSuffix.Checked = FlightPlanner.bLastCompile_Suffix
+            Me.chkSuffix.Checked = bLastCompile_Suffix
             EnableButtons()
         End If
     End Sub
 
     Private Function CheckTrafficFileName(ByVal sFile As String) As String
-        If FlightPlanner.UniquePartOfFilename(sFile, "Traffic", False) = "" Then
+        If UniquePartOfFilename(sFile, "Traffic", False) = "" Then
             Dim oRes As Microsoft.VisualBasic.MsgBoxResult = MsgBox("Compiled traffic is usually saved in files with names begining with ""Traffic"".  Do you wish this name to be prepended?", MsgBoxStyle.YesNoCancel)
             ' Cancel gives back an empty name, No keeps the name as typed, Yes prepends
             ' "Traffic_".
@@ -59,21 +68,21 @@ Public Class CompileDialog
     End Function
 
     Private Sub btnSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelect.Click
-        Dim sFN As String = FlightPlanner.GetFileForSave(sCompileDir, True, tbFile.Text, "Traffic", True, AddressOf CheckTrafficFileName)
+        Dim sFN As String = GetFileForSave(sCompileDir, True, tbFile.Text, AIFP.TEMPLATE_TRAFFIC, "bgl", True, AddressOf CheckTrafficFileName, "Compile to Traffic File")
         If sFN <> "" Then
             Me.tbFile.Text = sFN
-            FlightPlanner.ParseFilePath(sFN, sCompileDir, Nothing, Nothing)
-            FlightPlanner.sLastCompile_Dir = sCompileDir
+            ParseFilePath(sFN, sCompileDir, Nothing, Nothing)
+            sLastCompile_Dir = sCompileDir
         End If
         EnableButtons()
     End Sub
 
     Private Sub EnableButtons()
         Dim sFN As String = tbFile.Text
-        FlightPlanner.ParseFilePath(sFN, Nothing, Nothing, Nothing)
+        ParseFilePath(sFN, Nothing, Nothing, Nothing)
         ' Compile stays disabled until the name has text beyond "Traffic" and a target folder is
         ' known.
-        btnCompile.Enabled = (FlightPlanner.UniquePartOfFilename(sFN, "Traffic", False) <> "" AndAlso sCompileDir <> "")
+        btnCompile.Enabled = (UniquePartOfFilename(sFN, "Traffic", False) <> "" AndAlso sCompileDir <> "")
         ' The "_FS" prefix makes LastIndexOf never return -1, and its index in the longer string
         ' lands just past the last "_FS" of the name, e.g. "Traffic_A_FSX.bgl" gives "X.BGL". With
         ' no "_FS", the index is 0 and the whole name is kept.
@@ -93,23 +102,22 @@ Public Class CompileDialog
 
     Private Function Compile(ByVal sFPPath As String, ByVal bForFSX As Boolean, ByVal bSuffix As Boolean) As Boolean
         Dim FPList As New List(Of FPListItem), APList As New List(Of APListItem), ACList As New List(Of ACListItem)
+        Dim listUsedACs As New List(Of Integer), listUsedAPs As New List(Of String)
 
         ' Stored before compiling, so "compile again" repeats these settings even after a failed
         ' compile.
-        FlightPlanner.sLastCompile_FPPath = sFPPath
-        FlightPlanner.sLastCompile_Dir = sCompileDir
-        FlightPlanner.bLastCompile_Suffix = bSuffix
+        sLastCompile_FPPath = sFPPath
+        sLastCompile_Dir = sCompileDir
+        bLastCompile_Suffix = bSuffix
         If bForFSX Then
-            FlightPlanner.sLastCompile_FSVer = "FSX"
+            sLastCompile_FSVer = "FSX"
         Else
-            FlightPlanner.sLastCompile_FSVer = "FS9"
+            sLastCompile_FSVer = "FS9"
         End If
 
-        Dim sUPoF As String = FlightPlanner.UniquePartOfFilename(sFPPath, "Traffic", False)
-        ' Dropped because the names built below already insert "_".
+        Dim sUPoF As String = UniquePartOfFilename(sFPPath, "Traffic", False)
+        ' Dropped because the name built below already inserts "_".
         If sUPoF.StartsWith("_") Then sUPoF = sUPoF.Substring(1)
-        ' Built before the suffix is applied, so the flight plan file keeps the name as chosen.
-        sFPPath = Application.StartupPath & "\Work\Flightplans_" & sUPoF & ".txt"
         Dim sSuffix As String
         If bSuffix Then
             If bForFSX Then
@@ -124,14 +132,39 @@ Public Class CompileDialog
         End If
         Dim sNewBGLPath As String = sCompileDir & "\Traffic_" & sUPoF & ".bgl"
 
-        Dim i As Integer = 0
-        If FlightPlanner.SaveFiles(sFPPath, FPList, APList, ACList, FlightPlanner.sLastCompile_FSVer, i, True) Then
-            If Compiler.CompileTrafficFile(sNewBGLPath, FPList, APList, ACList, bForFSX) Then
-                MsgBox("Compile successful")
-                FlightPlanner.SetTitleBar(sNewBGLPath, False)
-                FlightPlanner.sLastCompile_Dir = sCompileDir
-            End If
+        If Not AIFP.ValidateListsForSave(listUsedACs, listUsedAPs, sLastCompile_FSVer) Then Return False
+        For Each fp As FPListItem In AIFP.lbFP.Items
+            If fp.ACRefNo > 0 Then FPList.Add(fp)
+        Next
+        For Each ac As ACListItem In AIFP.cbAC.Items
+            If listUsedACs.Contains(ac.RefNo) Then ACList.Add(ac)
+        Next
+        Dim sNonStock As String = ""
+        For Each sICAO As String In listUsedAPs
+            Dim ap As APListItem = AIFP.GetListItemByICAO_AP(sICAO)
+            If ap IsNot Nothing Then APList.Add(ap)
+            If AIFP.bIDNonStockAPs AndAlso Not IsStockAirport(sICAO, bForFSX) Then sNonStock &= sICAO.Trim & vbCrLf
+        Next
+        If sNonStock <> "" Then OutputLongMsg(sNonStock, "Airports that are not stock " & sLastCompile_FSVer & " airports:", "Non-Stock Airports", Nothing, Nothing, "")
+
+        If Compiler.CompileTrafficFile(sNewBGLPath, FPList, APList, ACList, bForFSX) Then
+            MsgBox("Compile successful")
+            AIFP.SetTitleBar(sNewBGLPath, False)
+            sLastCompile_Dir = sCompileDir
+            Return True
         End If
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' An airport is stock when AirportList.dat flags it "*" for the target version; an FS9 flag
+    ''' longer than one character names the FSX airport that replaces a stock FS9 one.
+    ''' </summary>
+    Private Shared Function IsStockAirport(ByVal sICAO As String, ByVal bForFSX As Boolean) As Boolean
+        Dim nIndex As Integer = AIFP.GetAirportIndexByICAO(sICAO)
+        If nIndex = -1 Then Return False
+        Dim sFlag As String = AIFP.listAirportList(nIndex).Split("|"c)(If(bForFSX, 8, 7))
+        Return sFlag = "*" OrElse (Not bForFSX AndAlso sFlag.Length > 1)
     End Function
 
     Private Sub btnCompile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCompile.Click

@@ -1,0 +1,49 @@
+Imports System.Collections.Concurrent
+Imports System.Threading
+
+''' <summary>
+''' Runs test bodies on one UI thread, where the program's default form instance (My.Forms.AIFP)
+''' lives, and opens that main form once with the shipped data files.
+''' </summary>
+Friend Module Ui
+    Private ReadOnly queue As New BlockingCollection(Of Action)
+    Private uiThread As Thread
+
+    Public Sub Run(ByVal work As Action)
+        If uiThread Is Nothing Then
+            uiThread = New Thread(Sub()
+                                      For Each a As Action In queue.GetConsumingEnumerable()
+                                          a()
+                                      Next
+                                  End Sub)
+            uiThread.IsBackground = True
+            uiThread.SetApartmentState(ApartmentState.STA)
+            uiThread.Start()
+        End If
+        Dim err As Exception = Nothing
+        Dim done As New ManualResetEventSlim
+        queue.Add(Sub()
+                      Try
+                          work()
+                      Catch ex As Exception
+                          err = ex
+                      Finally
+                          done.Set()
+                      End Try
+                  End Sub)
+        done.Wait()
+        If err IsNot Nothing Then Throw New Exception(err.ToString, err)
+    End Sub
+
+    ''' <summary>The program's main form, shown (and so loaded) on first use.</summary>
+    Public Function MainForm() As Global.AIFP.AIFP
+        Dim f As Global.AIFP.AIFP = Global.My.MyProject.Forms.AIFP
+        If Not f.Visible Then
+            File.WriteAllText(Path.Combine(Application.StartupPath, "AIFP.ini"), _
+                "Last Version Run=1.6.00" & vbCrLf & "No Automatic Updates=True" & vbCrLf)
+            f.Show()
+        End If
+        Application.DoEvents()
+        Return f
+    End Function
+End Module
