@@ -397,6 +397,13 @@ Module Utilities
     End Function
 #End Region
 
+    Friend Function ShellOpen(ByVal sPath As String) As Process
+        ' Opens a document with the desktop's default program; off Windows the path goes to
+        ' xdg-open, since Process.Start(document) is refused there.
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then Return Process.Start(sPath)
+        Return Process.Start("xdg-open", """" & sPath & """")
+    End Function
+
 #Region " Text File (List): Line Oriented "
 
     ''' <summary>
@@ -406,13 +413,6 @@ Module Utilities
     ''' <param name="listFile"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Friend Function ShellOpen(ByVal sPath As String) As Process
-        ' Opens a document with the desktop's default program; off Windows the path goes to
-        ' xdg-open, since Process.Start(document) is refused there.
-        If Environment.OSVersion.Platform = PlatformID.Win32NT Then Return Process.Start(sPath)
-        Return Process.Start("xdg-open", """" & sPath & """")
-    End Function
-
     Friend Function ReadTextFile_List(ByVal sPath As String, ByRef listFile As List(Of String)) As Boolean
         Dim fileIO As StreamReader = Nothing
 
