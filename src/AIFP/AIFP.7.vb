@@ -96,7 +96,7 @@ Partial Public Class AIFP
     End Sub
 
     Private Sub OpenAircraftTextEditor()
-        Dim tp As New Process()                                     ' process that opens the file with its associated program
+        Dim tp As Process                                           ' process that opens the file with its associated program
         Dim sPath As String                                         ' file path
         Dim nRefNo As Integer                                       ' starting reference no.
 
@@ -106,13 +106,9 @@ Partial Public Class AIFP
         nRefNo = GetSelectedRefNo_AC()                              ' get currently selected ref no.
 
         SaveToFile(sPath, Nothing, Nothing, True)                   ' save current list to temp file
-        tp.EnableRaisingEvents = True
         ' The temp .txt file is opened by the shell with its associated program, not by this form.
-        tp.StartInfo.FileName = sPath
-        tp.StartInfo.WindowStyle = ProcessWindowStyle.Normal        ' open new Text Editor
-
-        tp.Start()                                                  ' create window
-        tp.WaitForExit(100)                                         ' pause to let 'start' event reset form's Enabled property
+        tp = Utilities.ShellOpen(sPath)                             ' open new Text Editor
+        tp.WaitForExit()                                            ' wait until the edit is done
 
         ' If the temp file still exists, it is read back as the new list and then deleted.
         If (My.Computer.FileSystem.FileExists(sPath)) Then          ' when we get back, read the results in

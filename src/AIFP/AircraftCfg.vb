@@ -72,10 +72,10 @@ Module AircraftCfg
                         End If
                         If bModelDir Then
                             If bTextureDir Then
-                                ' CInt(True) is -1 in VB, so Abs gives 1 when Aircraft.cfg exists.
+                                ' CInt(True) is -1 in VB, so Abs gives 1 when aircraft.cfg exists.
                                 ' A missing file returns 0 at once and ends the scan of the other
                                 ' subfolders.
-                                Return Math.Abs(CInt(My.Computer.FileSystem.FileExists(sDir & "\Aircraft.cfg")))
+                                Return Math.Abs(CInt(My.Computer.FileSystem.FileExists(sDir & "\aircraft.cfg")))
                             End If
                         End If
                     End If

@@ -6,7 +6,7 @@ Namespace AIFP
 ''' </summary>
 Public Class AirportEditor
     Public Shared listICAO As List(Of String)
-    Public sLastAirportEdit_FSVer As String = ""
+    Public Shared sLastAirportEdit_FSVer As String = ""
     '
     'airportlist data indices
     Private Const APLIST_ICAO As Integer = 9
@@ -372,7 +372,7 @@ Public Class AirportEditor
     ''' <summary>
     ''' sDesType "ICAO" looks up by ICAO; anything else looks up by IATA. An unlisted airport is
     ''' filled from its APListItem, else from the bulk file in bulk edit, else from
-    ''' Airports_Temp.dat, and stays new. For a listed airport in bulk edit with chkReplace, only
+    ''' Airport_Temp.dat, and stays new. For a listed airport in bulk edit with chkReplace, only
     ''' position and elevation come from the bulk file.
     ''' </summary>
     Private Sub GetAirport(ByVal sDes As String, ByVal sDesType As String, ByVal bMsg As Boolean)
@@ -393,7 +393,7 @@ Public Class AirportEditor
                 ElseIf bBulkEdit Then
                     aAP = AIFP.MakeAirportListItemFromAPFile(tbAPFile.Text, sDes)
                 Else
-                    aAP = AIFP.MakeAirportListItemFromAPFile(Application.StartupPath & "\Airports_Temp.dat", sDes)
+                    aAP = AIFP.MakeAirportListItemFromAPFile(Application.StartupPath & "\Airport_Temp.dat", sDes)
                 End If
                 If aAP(APLIST_ICAO) <> "" Then
                     If DisplayAPData(aAP) And Not bDoAll Then

@@ -252,14 +252,14 @@ Public Class CollectAircraft
             sic = lbAC.SelectedIndices
             For i = 0 To sic.Count - 1
                 sAC = lbAC.Items(sic(i)).ToString
-                SendACItem(i + 1, sAC, 1)
+                SendACItem(CInt(Val(tbRefNo.Text)) + i, sAC, 1)
             Next
 
         Else
             'save all items
             For i = 0 To lbAC.Items.Count - 1
                 sAC = lbAC.Items(i).ToString
-                SendACItem(i + 1, sAC, 1)
+                SendACItem(CInt(Val(tbRefNo.Text)) + i, sAC, 1)
             Next
         End If
 
@@ -272,7 +272,7 @@ Public Class CollectAircraft
         ' Entries hold "title,speed", so searching for the bare title normally misses. The
         ' complement of the result is then the insertion point, where the "title," entry sits if
         ' it exists.
-        Dim nIdx As Integer = -listAircraft.BinarySearch(sTitle) - 1
+        Dim nIdx As Integer = -listAircraft.BinarySearch(sTitle, New AIFP.AsciiCompare) - 1
 
         If nIdx < listAircraft.Count Then
             Dim sAC As String = listAircraft(nIdx)

@@ -229,8 +229,9 @@ Public Class TimezoneEditor
     Private Sub SaveFile(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Dim bResult As Boolean
 
-        bResult = Utilities.WriteTextFile_List(Application.StartupPath & "\Timezone", AIFP.listUTCOffsets)
+        bResult = Utilities.WriteTextFile_List(Application.StartupPath & "\Timezone.dat", AIFP.listUTCOffsets)
         If bResult Then
+            bFileChanged = False
             MsgBox("Updated timezone data saved.")
             AIFP.lbAP.Update()
 
