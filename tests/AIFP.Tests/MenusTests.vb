@@ -61,6 +61,138 @@ Public Class MenusTests
         Return sRoot
     End Function
 
+    ''' <summary>Fills the main form's aircraft list from lines of an aircraft text file.</summary>
+    Private Shared Function LoadAircraft(ByVal f As Global.AIFP.AIFP, ByVal bAppend As Boolean, ByVal ParamArray lines() As String) As String
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), "Aircraft_" & Guid.NewGuid().ToString("N") & ".txt")
+        File.WriteAllLines(sFile, lines)
+        Invoke(f, "GetAircraftFile", sFile, bAppend)
+        Return sFile
+    End Function
+
+    <Fact>
+    Public Sub AircraftListLoadsAppendsAndSaves()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Dim sFile = LoadAircraft(f, False, "AC#1,450,""Test B737 Alpha""")
+                   LoadAircraft(f, True, "AC#2,300,""Test Dash 8""")
+                   Assert.Equal(2, f.cbAC.Items.Count)
+                   Assert.Equal(2, f.GetRefNoByTitle_AC("Test Dash 8"))
+                   f.sCurrentACFile = sFile
+                   Invoke(f, "mnuAC_SaveAs_Click", f.mnuAC_Save, EventArgs.Empty)
+                   Assert.Contains("AC#2,300,""Test Dash 8""", File.ReadAllText(sFile))
+                   f.ClearList_AC()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AircraftEditorShowsWritesAndAddsAircraft()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Dim sRoot = MakeFS9(), sOldFS9 = f.sPath_FS9
+                   Dim sAC = Path.Combine(sRoot, "Aircraft", "B737")
+                   f.sPath_FS9 = sRoot
+                   f.bBackupFiles = True
+                   AircraftEditor.bModifyAircraft = False
+                   Dim ed As New AircraftEditor
+                   ed.Show()
+                   Try
+                       ed.tbFolder.Text = sAC
+                       Assert.True(CBool(Invoke(ed, "GetAircraftData")))
+                       ed.cbAircraft.SelectedIndex = 0
+                       Assert.Equal("N100", ed.tbTailNo.Text)
+                       Assert.Equal("450", ed.tbCruiseSpeed.Text)
+                       Assert.Equal("20", ed.tbSize.Text)
+                       ed.tbTailNo.Text = "N999"
+                       ed.tbSize.Text = "40"
+                       Assert.True(CBool(Invoke(ed, "SaveAircraftData")))
+                       Assert.Contains("atc_id = N999", File.ReadAllText(Path.Combine(sAC, "aircraft.cfg")))
+                       Assert.Equal(40, File.ReadAllBytes(Path.Combine(sAC, "model", "b737.mdl"))(28))
+                       Assert.NotEmpty(Directory.GetFiles(sAC, "*.bak"))
+                       ed.btnUseAC.PerformClick()
+                       ed.btnAddAll.PerformClick()
+                       Assert.NotEqual(-1, f.GetRefNoByTitle_AC("Test B737 Alpha"))
+                       Assert.NotEqual(-1, f.GetRefNoByTitle_AC("Test B737 Beta"))
+                   Finally
+                       ed.Dispose()
+                       MessageBox_NonModal.CloseMsgBox()
+                       f.sPath_FS9 = sOldFS9
+                       f.bBackupFiles = False
+                       f.ClearList_AC()
+                       Directory.Delete(sRoot, True)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AircraftCfgByUnknownTitleFindsNothing()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Dim sRoot = MakeFS9(), sOldFS9 = f.sPath_FS9
+                   f.sPath_FS9 = sRoot
+                   Dim list As New List(Of String)
+                   Try
+                       Assert.EndsWith("B737", AircraftCfg.GetAircraftCfgByTitle(list, "Test B737 Beta", "FS9"))
+                       Assert.Equal("", AircraftCfg.GetAircraftCfgByTitle(list, "No Such Aircraft", "FS9"))
+                       Assert.Empty(list)
+                   Finally
+                       f.sPath_FS9 = sOldFS9
+                       Directory.Delete(sRoot, True)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CreateNewAircraftListNumbersFromStartingRefNo()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Dim sRoot = MakeFS9(), sOldFS9 = f.sPath_FS9
+                   f.sPath_FS9 = sRoot
+                   CollectAircraft.bRestoreCruiseSpeed = False
+                   Dim dlg As New CollectAircraft
+                   dlg.Show()
+                   Try
+                       dlg.rbFS9.Checked = True
+                       dlg.rbFS9.PerformClick()
+                       dlg.btnScan.PerformClick()
+                       Assert.Equal(2, dlg.lbAC.Items.Count)
+                       dlg.tbRefNo.Text = "5"
+                       dlg.btnSaveAll.PerformClick()
+                       Assert.Equal(5, f.GetRefNoByTitle_AC("Test B737 Alpha"))
+                       Assert.Equal(6, f.GetRefNoByTitle_AC("Test B737 Beta"))
+                       Assert.Equal(450, f.GetCruiseSpeedByRefNo_AC(6))
+                   Finally
+                       dlg.Dispose()
+                       f.sPath_FS9 = sOldFS9
+                       f.ClearList_AC()
+                       Directory.Delete(sRoot, True)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RestoreCruiseSpeedsFromAircraftFolders()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Dim sRoot = MakeFS9(), sOldFS9 = f.sPath_FS9
+                   f.sPath_FS9 = sRoot
+                   LoadAircraft(f, False, "AC#7,123,""Test B737 Beta""")
+                   CollectAircraft.bRestoreCruiseSpeed = True
+                   Dim dlg As New CollectAircraft
+                   dlg.Show()
+                   Try
+                       dlg.rbFS9.Checked = True
+                       dlg.rbFS9.PerformClick()
+                       Assert.Equal({"Cruise speeds restored"}, Answering("OK", Sub() dlg.btnScan.PerformClick()))
+                       Assert.Equal(450, f.GetCruiseSpeedByRefNo_AC(7))
+                   Finally
+                       dlg.Dispose()
+                       f.sPath_FS9 = sOldFS9
+                       f.ClearList_AC()
+                       Directory.Delete(sRoot, True)
+                   End Try
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub TimezoneEditorSavesToTimezoneDat()
         Ui.Run(Sub()
