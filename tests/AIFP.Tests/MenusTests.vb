@@ -19,14 +19,17 @@ Public Class MenusTests
 
     ''' <summary>
     ''' Runs a body that shows modal message boxes: a timer answers each one with the button
-    ''' named sAnswer (or closes it) and the texts shown are returned.
+    ''' named sAnswer (or closes it) and the texts shown are returned; with sForm it also closes that dialog.
     ''' </summary>
-    Private Shared Function Answering(ByVal sAnswer As String, ByVal body As Action) As List(Of String)
+    Private Shared Function Answering(ByVal sAnswer As String, ByVal body As Action, Optional ByVal sForm As String = "MessageBoxForm") As List(Of String)
         Dim seen As New List(Of String)
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                For Each fm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                   If fm.GetType().Name = "MessageBoxForm" AndAlso fm.Visible Then
+                                   If fm.GetType().Name = sForm AndAlso fm.Visible AndAlso sForm <> "MessageBoxForm" Then
+                                       seen.Add(sForm)
+                                       fm.Close()
+                                   ElseIf fm.GetType().Name = "MessageBoxForm" AndAlso fm.Visible Then
                                        seen.Add(CStr(Field(fm, "msgbox_text")))
                                        Dim b = fm.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = sAnswer)
                                        If b IsNot Nothing Then b.PerformClick() Else fm.Close()
@@ -190,6 +193,240 @@ Public Class MenusTests
                        f.ClearList_AC()
                        Directory.Delete(sRoot, True)
                    End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AircraftListComesBackFromTextEditor()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   LoadAircraft(f, False, "AC#1,450,""Test B737 Alpha""")
+                   ' An "editor" that takes a second, then changes the cruise speed in the file it is given.
+                   Dim sBin = Path.Combine(Path.GetTempPath(), "aifp7_" & Guid.NewGuid().ToString("N"))
+                   Directory.CreateDirectory(sBin)
+                   File.WriteAllText(Path.Combine(sBin, "xdg-open"), "#!/bin/sh" & vbLf & "sleep 1" & vbLf &
+                       "sed -i 's/AC#1,450/AC#1,460/' ""$(printf '%s' ""$1"" | tr '\\' '/')""" & vbLf)
+                   Process.Start("chmod", "+x " & Path.Combine(sBin, "xdg-open")).WaitForExit()
+                   Dim sOldPath = Environment.GetEnvironmentVariable("PATH")
+                   Environment.SetEnvironmentVariable("PATH", sBin & ":" & sOldPath)
+                   Try
+                       f.cmnuAC_TextEditor.PerformClick()
+                       Assert.Equal(460, f.GetCruiseSpeedByRefNo_AC(1))
+                   Finally
+                       Environment.SetEnvironmentVariable("PATH", sOldPath)
+                       f.ClearList_AC()
+                       Directory.Delete(sBin, True)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AircraftDeleteSelectedUnusedAndClear()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   LoadAircraft(f, False, "AC#1,450,""A1""", "AC#2,450,""A2""", "AC#3,450,""A3""")
+                   f.cbAC.SelectedIndex = 0
+                   Assert.Equal({"Please confirm AC#1 is to be deleted"}, Answering("OK", Sub() f.cmnuAC_Delete.PerformClick()))
+                   f.DeleteListItemByList_AC(New List(Of Integer) From {2}, False)   ' what Delete Unused does with AC#2 in use
+                   Assert.Equal(2, f.GetRefNoByIndex_AC(0))
+                   Assert.Equal(1, f.cbAC.Items.Count)
+                   Answering("OK", Sub() f.mnuAC_Clear.PerformClick())
+                   Assert.Equal(0, f.cbAC.Items.Count)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteSelectedWithoutSelectionSaysSo()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   f.ClearList_AC()
+                   Assert.Equal({"No aircraft is currently selected"}, Answering("OK", Sub() Invoke(f, "DeleteSelectedListItem_AC")))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FindAircraftInTrafficFile()
+        Dim sFile = Path.Combine(Path.GetTempPath(), "aifp7_" & Guid.NewGuid().ToString("N") & ".bgl")
+        Dim title = Text.Encoding.ASCII.GetBytes("Test B737 Alpha")
+        Dim b(270 + title.Length) As Byte
+        BitConverter.GetBytes(252).CopyTo(b, 192 + 16)          ' aircraft table offset
+        BitConverter.GetBytes(b.Length).CopyTo(b, 212 + 16)     ' next table offset
+        BitConverter.GetBytes(260).CopyTo(b, 256)               ' index: (RefNo-1 = 0, record offset)
+        title.CopyTo(b, 270)                                    ' record: title at +10
+        File.WriteAllBytes(sFile, b)
+        Try
+            Assert.True(Compiler.FindACInTrafficFile(sFile, "Test B737 Alpha"))
+            Assert.False(Compiler.FindACInTrafficFile(sFile, "Test B737 Beta"))
+        Finally
+            File.Delete(sFile)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MenusOpenTheirDialogs()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Dim items() As ToolStripItem = {f.mnuAP_Edit, f.mnuAP_BulkUpdate, f.mnuAP_LocalTime, f.mnuAC_OpenEditor, f.mnuAC_Create, f.mnuHelp_About}
+                   Dim names = {"AirportEditor", "AirportEditor", "TimezoneEditor", "AircraftEditor", "CollectAircraft", "AboutBox"}
+                   For i = 0 To items.Length - 1
+                       Assert.Contains(names(i), Answering("OK", Sub() items(i).PerformClick(), names(i)))
+                   Next
+                   Assert.Equal("*", AirportEditor.listICAO.DefaultIfEmpty("*").First())
+                   Assert.Equal("", TimezoneEditor.sOpeningICAO)
+                   Assert.False(AircraftEditor.bModifyAircraft)
+                   Assert.False(CollectAircraft.bRestoreCruiseSpeed)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AirportTreeCallbacksGiveIcaoAndOffsets()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Dim n = f.GetAirportIndexByICAO("EGLL")
+                   Invoke(f, "tv_AfterCheck", n)
+                   Assert.Equal("EGLL", f.sLastICAOSelected)
+                   Assert.Contains("Standard: 0  Summer: 1", CStr(Invoke(f, "tv_MakeNodeText", New Object() {f.GetAirportDataByIndex(n)})))
+                   f.sLastICAOSelected = ""
+               End Sub)
+    End Sub
+
+    ''' <summary>Backs up the airport files the editor writes, runs the body, then restores them.</summary>
+    Private Shared Sub WithAirportFiles(ByVal f As Global.AIFP.AIFP, ByVal body As Action)
+        Dim names = {"AirportList.dat", "AirportList-Updates.dat", "ICAO-IATA.dat", "Airport_Temp.dat"}
+        Dim old = names.Select(Function(s) Path.Combine(Application.StartupPath, s)).ToDictionary(Function(s) s, Function(s) If(File.Exists(s), File.ReadAllBytes(s), Nothing))
+        Try
+            body()
+        Finally
+            For Each kv In old
+                If kv.Value Is Nothing Then File.Delete(kv.Key) Else File.WriteAllBytes(kv.Key, kv.Value)
+            Next
+            f.GetAirportList()
+            f.MakeAPIndicesLists()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AirportEditorEditsAppliesAndSaves()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   WithAirportFiles(f, Sub()
+                                           AirportEditor.listICAO = New List(Of String)
+                                           Dim ap As New AirportEditor
+                                           ap.Show()
+                                           Invoke(ap, "GetAirport", "LHR", "IATA", True)
+                                           Assert.Equal("EGLL", ap.tbICAO.Text)
+                                           ap.tbName.Text = "Heathrow Test"
+                                           Dim msgs = Answering("OK", Sub()
+                                                                          ap.btnApply.PerformClick()
+                                                                          Invoke(ap, "SaveFile")
+                                                                      End Sub)
+                                           Assert.Equal({"Airport saved/updated", "Updated airport list saved."}, msgs)
+                                           ap.Dispose()
+                                           Dim sLine = "United Kingdom|England|London|Heathrow Test|"
+                                           Assert.Contains(File.ReadAllLines(Path.Combine(Application.StartupPath, "AirportList.dat")), Function(s) s.StartsWith(sLine))
+                                           Assert.Contains(File.ReadAllLines(Path.Combine(Application.StartupPath, "AirportList-Updates.dat")), Function(s) s.StartsWith(sLine))
+                                       End Sub)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AirportEditorUnknownAirportSaysSo()
+        Ui.Run(Sub()
+                   Ui.MainForm()
+                   AirportEditor.listICAO = New List(Of String)
+                   Dim ap As New AirportEditor
+                   ap.Show()
+                   Assert.Equal({"No information is available for airport ""ZZZZ""."}, Answering("OK", Sub() Invoke(ap, "GetAirport", "ZZZZ", "ICAO", True)))
+                   ap.Dispose()
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AirportEditorTakesTemporaryAndBulkAirports()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   WithAirportFiles(f, Sub()
+                                           Dim sLine = "KXYZ,N40* 30.00000',W075* 15.00000',1000"
+                                           File.WriteAllText(Path.Combine(Application.StartupPath, "Airport_Temp.dat"), sLine & vbCrLf)
+                                           Dim sBulk = Path.Combine(Path.GetTempPath(), "Airports_aifp7.txt")
+                                           File.WriteAllText(sBulk, sLine.Replace("KXYZ", "KXYY") & vbCrLf)
+                                           AirportEditor.listICAO = New List(Of String)
+                                           Dim ap As New AirportEditor
+                                           ap.Show()
+                                           Answering("OK", Sub() Invoke(ap, "GetAirport", "KXYZ", "ICAO", True))
+                                           Assert.Contains("40", ap.tbLat.Text)
+                                           AirportEditor.listICAO = New List(Of String) From {"*"}
+                                           Invoke(ap, "LoadAirportOnStartup", Nothing, EventArgs.Empty)
+                                           ap.tbAPFile.Text = sBulk
+                                           Answering("OK", Sub() Invoke(ap, "GetBulkUpdateFile", sBulk))
+                                           Assert.Equal("KXYY", ap.tbICAO.Text)
+                                           Assert.Contains("75", ap.tbLon.Text)
+                                           ap.Dispose()
+                                           File.Delete(sBulk)
+                                       End Sub)
+               End Sub)
+    End Sub
+
+    ''' <summary>A fresh main form, which reads the ini as on a restart.</summary>
+    Private Shared Function Restarted() As Global.AIFP.AIFP
+        Dim f2 As New Global.AIFP.AIFP
+        f2.Show()
+        For i = 1 To 20
+            Threading.Thread.Sleep(10)
+            Application.DoEvents()
+        Next
+        Return f2
+    End Function
+
+    <Fact>
+    Public Sub OptionsToggleTakeEffectAndSurviveRestart()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Dim items = {f.mnuOptions_DefaultFSX, f.mnuOptions_Reload, f.mnuOptions_NoBackup, f.mnuOptions_SuppressWarnings, f.mnuOptions_IDNonStockAPs, f.mnuOptions_AllDrives}
+                   Dim sOld9 = f.sPath_FS9, sOldX = f.sPath_FSX
+                   f.sPath_FS9 = "C:\FS9" : f.sPath_FSX = "C:\FSX"
+                   f.mnuOptions.ShowDropDown()
+                   Try
+                       Assert.Equal("FS9", f.GetPreferredVersion())
+                       For Each m In items
+                           m.PerformClick()
+                       Next
+                       Assert.Equal("FSX", f.GetPreferredVersion())
+                       f.sPath_FS9 = sOld9 : f.sPath_FSX = sOldX
+                       Invoke(f, "SaveIniFile")
+                       Dim f2 = Restarted()
+                       Assert.Equal({True, True, True, True, True, True, True},
+                                    {f2.bDefaultToFSX, f2.bReloadOnStartup, f2.bBackupFiles, f2.bSuppressWarnings, f2.bIDNonStockAPs, f2.bAccessAllDrives, f2.bNoAutoUpdates})
+                       f2.Close()
+                   Finally
+                       f.mnuOptions.HideDropDown()
+                       f.sPath_FS9 = sOld9 : f.sPath_FSX = sOldX
+                       f.bDefaultToFSX = False : f.bReloadOnStartup = False : f.bBackupFiles = False
+                       f.bSuppressWarnings = False : f.bIDNonStockAPs = False : f.bAccessAllDrives = False
+                       Invoke(f, "SaveIniFile")
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LastAirportEditVersionSurvivesRestart()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   AirportEditor.listICAO = New List(Of String)
+                   Dim ap As New AirportEditor
+                   ap.Show()
+                   ap.chkFSX.Checked = True
+                   ap.chkFS9.Checked = False
+                   ap.Dispose()
+                   Invoke(f, "SaveIniFile")
+                   AirportEditor.sLastAirportEdit_FSVer = ""
+                   Dim f2 = Restarted()
+                   f2.Close()
+                   ap = New AirportEditor
+                   ap.Show()
+                   Assert.True(ap.chkFSX.Checked)
+                   Assert.False(ap.chkFS9.Checked)
+                   ap.Dispose()
                End Sub)
     End Sub
 
