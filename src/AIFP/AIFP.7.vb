@@ -234,7 +234,7 @@ Partial Public Class AIFP
         Try                                                         ' new process
             ' The help page opens through its file association. Any failure, such as a missing
             ' file, is shown as a message.
-            Process.Start(sPath)                                    ' try default opener
+            Utilities.ShellOpen(sPath)                              ' try default opener
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

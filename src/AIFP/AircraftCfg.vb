@@ -75,7 +75,7 @@ Module AircraftCfg
                                 ' CInt(True) is -1 in VB, so Abs gives 1 when Aircraft.cfg exists.
                                 ' A missing file returns 0 at once and ends the scan of the other
                                 ' subfolders.
-                                Return Math.Abs(CInt(My.Computer.FileSystem.FileExists(sDir & "\Aircraft.cfg")))
+                                Return Math.Abs(CInt(My.Computer.FileSystem.FileExists(sDir & "\aircraft.cfg")))
                             End If
                         End If
                     End If

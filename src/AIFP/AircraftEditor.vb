@@ -793,12 +793,8 @@ Public Class AircraftEditor
 
 
     Private Sub btnImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImage.Click
-        Dim image As New Diagnostics.Process
-
-        image.StartInfo.FileName = sPath_Image
-        image.StartInfo.WindowStyle = Diagnostics.ProcessWindowStyle.Normal
         ' Opens the thumbnail with whatever program the system associates with the file.
-        image.Start()
+        Utilities.ShellOpen(sPath_Image)
     End Sub
 
 End Class

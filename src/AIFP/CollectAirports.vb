@@ -416,7 +416,7 @@ Public Class CollectAirports
                     ' Only types 3 and 39 are used; all others are skipped.
                     If byREP_Data(iREP_Ptr) = 3 Or byREP_Data(iREP_Ptr) = 39 Then
                         '3 or 39  - there is only one of each
-                        iREP_RoundDwn = CInt(BitConverter.ToUInt32(byREP_Data, 16))
+                        iREP_RoundDwn = CInt(BitConverter.ToUInt32(byREP_Data, iREP_Ptr + 16))
                         If iREP_RoundDwn > UBound(oscenDB) Then ReDim oscenDB(iREP_RoundDwn)
                         ifs.Position = BitConverter.ToUInt32(byREP_Data, iREP_Ptr + 12)
                         ifs.Read(oscenDB, 0, iREP_RoundDwn)

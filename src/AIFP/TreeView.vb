@@ -890,14 +890,15 @@ Public Class TreeView
             ' LINK FOLDER TREE: Create trees for all drive letters.
             '----------------------------------------------------------
             tv.Nodes.Clear()
+            tv.PathSeparator = IO.Path.DirectorySeparatorChar
 
             For Each objDrive As IO.DriveInfo In System.IO.DriveInfo.GetDrives()
 
                 ' Fixed drives are always listed; other drives only when bAccessAllDrives is set
                 ' and the drive is ready.
                 If objDrive.DriveType = IO.DriveType.Fixed OrElse (AIFP.bAccessAllDrives AndAlso objDrive.IsReady) Then
-                    ' Add the root nodes.
-                    tvnParent = tv.Nodes.Add(objDrive.Name.Substring(0, objDrive.Name.Length - 1))
+                    ' Add the root nodes: "C:\" gives "C:"; a root of "/" alone (off Windows) stays "/".
+                    tvnParent = tv.Nodes.Add(objDrive.Name.Substring(0, Math.Max(objDrive.Name.Length - 1, 1)))
 
                     tvnParent.Nodes.Add("")          ' Add dummy node so user can expand
                     tvnParent.ImageKey = "drive"
@@ -1042,8 +1043,8 @@ Public Class TreeView
                             ' A folder still at 0 is dimmed with the "empty" key, which the check
                             ' cascade and click toggling skip.
                             If nQualifyLevel > 0 Then
-                                tvnChild.ImageKey = "folder-closed"
-                                tvnChild.SelectedImageKey = "folder-closed"
+                                tvnChild.ImageKey = "folder_closed"
+                                tvnChild.SelectedImageKey = "folder_closed"
 
                                 ' The new child takes the parent's check state. Setting Checked
                                 ' raises AfterCheck again.

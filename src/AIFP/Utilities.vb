@@ -202,7 +202,7 @@ Module Utilities
         ' Each ByRef output is written only if the caller passed a non-Nothing value. When
         ' sFileType is given but the name has no dot, neither sFileType nor sFileName is changed.
         ' For example, "C:\d\f.txt" gives "C:\d", "f" and "txt".
-        nLastSlash = sPath.LastIndexOf("\")
+        nLastSlash = sPath.LastIndexOfAny("\/".ToCharArray())
         If Not sDirectory Is Nothing Then
             If nLastSlash >= 0 Then
                 sDirectory = sPath.Substring(0, nLastSlash)
@@ -237,9 +237,9 @@ Module Utilities
     ''' <remarks></remarks>
     Friend Function GetLastElement(ByRef sPath As String) As String
         ' Prepending "\" shifts the found index by one, so it points just past the last backslash
-        ' in sPath. With no backslash it is 0 and the whole string is returned. For example,
+        ' (or "/") in sPath. With neither it is 0 and the whole string is returned. For example,
         ' "C:\a\b.txt" gives "b.txt".
-        Return sPath.Substring(("\" & sPath).LastIndexOf("\"))
+        Return sPath.Substring(("\" & sPath).LastIndexOfAny("\/".ToCharArray()))
     End Function
 
     ''' <summary>
@@ -399,9 +399,10 @@ Module Utilities
 
     Friend Function ShellOpen(ByVal sPath As String) As Process
         ' Opens a document with the desktop's default program; off Windows the path goes to
-        ' xdg-open, since Process.Start(document) is refused there.
+        ' xdg-open, since Process.Start(document) is refused there; its "\" become "/", as
+        ' MONO_IOMAP does not reach another program.
         If Environment.OSVersion.Platform = PlatformID.Win32NT Then Return Process.Start(sPath)
-        Return Process.Start("xdg-open", """" & sPath & """")
+        Return Process.Start("xdg-open", """" & sPath.Replace("\", "/") & """")
     End Function
 
 #Region " Text File (List): Line Oriented "
