@@ -433,8 +433,9 @@ Public Class TreeView
 
     Private Sub tv_AfterSelect(sender As Object, e As System.Windows.Forms.TreeViewEventArgs) Handles tv.AfterSelect
 
-        ' A node with a dummy child has a FirstNode, so only loaded leaves act as a pick.
-        If (e.Node.FirstNode Is Nothing) AndAlso Not e.Node.ImageKey.Equals("empty", StringComparison.InvariantCultureIgnoreCase) Then
+        ' A node with a dummy child has a FirstNode, so only loaded leaves act as a pick. Mono
+        ' raises this with no node after AfterExpand has cleared the selection.
+        If (e.Node IsNot Nothing) AndAlso (e.Node.FirstNode Is Nothing) AndAlso Not e.Node.ImageKey.Equals("empty", StringComparison.InvariantCultureIgnoreCase) Then
 
             If bTree_Airport Then
                 Me.AfterCheck_AP(e.Node)
@@ -932,7 +933,7 @@ Public Class TreeView
 
         ' The path must continue past this node with a separator. For "C:\Data\Maps", C: and Data
         ' are expanded but Maps is not.
-        If sOpenAtPath.StartsWith(tvn.FullPath & IO.Path.DirectorySeparatorChar, StringComparison.InvariantCultureIgnoreCase) Then
+        If sOpenAtPath.StartsWith((tvn.FullPath & IO.Path.DirectorySeparatorChar).Replace("//", "/"), StringComparison.InvariantCultureIgnoreCase) Then
 
             ' Expand raises AfterExpand, which loads the children that the loop below visits.
             tvn.Expand()
@@ -972,7 +973,8 @@ Public Class TreeView
                     tvn.SelectedImageKey = "folder_open"
                 End If
 
-                strPath = tvn.FullPath
+                ' Off Windows the root "/" and the separator join as "//": one is dropped.
+                strPath = tvn.FullPath.Replace("//", "/")
                 ' "C:" alone names the current directory on that drive, not its root. Setting
                 ' CurrentDirectory to "C:\" makes the bare form resolve to the root. This changes
                 ' the process-wide current directory, and the change outlasts the dialog.
@@ -1155,7 +1157,7 @@ Public Class TreeView
 
                 'If the node was never expanded, the files and folders below it are searched here
                 ' ----------------------------------------------------------------------------------------
-                fullPath = tvn.FullPath
+                fullPath = tvn.FullPath.Replace("//", "/")
                 If Not (tvn.ImageKey.Equals("file", StringComparison.InvariantCultureIgnoreCase)) Then
                     ' The same drive-root handling applies as in AfterExpand_Path.
                     If fullPath.Length = 2 Then My.Computer.FileSystem.CurrentDirectory = fullPath & IO.Path.DirectorySeparatorChar

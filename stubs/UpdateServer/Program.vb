@@ -6,6 +6,8 @@
 ' Root folders here: same/ (answers version 1.6.00: nothing offered) and newer/ (1.7.00 and its
 ' archive: offered and downloaded).
 Public Module UpdateServer
+    ''' <summary>Requests answered so far (read by tests waiting for the program's request).</summary>
+    Public nServed As Integer
 
     Public Function Main(ByVal args() As String) As Integer
         If args.Length < 2 Then
@@ -63,6 +65,7 @@ Public Module UpdateServer
         ns.Write(head, 0, head.Length)
         ns.Write(body, 0, body.Length)
         ns.Flush()
+        Interlocked.Increment(nServed)
         Console.WriteLine(sRequest & " -> " & If(bOk, "200", "404"))
     End Sub
 
