@@ -131,6 +131,7 @@ Public Class HostTests
                    Finally
                        Environment.SetEnvironmentVariable("PATH", sPath)
                        Environment.SetEnvironmentVariable("XDG_OPEN_LOG", Nothing)
+                       File.Delete(sLog)
                    End Try
                End Sub)
     End Sub
@@ -167,6 +168,7 @@ Public Class HostTests
                        Assert.False(File.Exists(Path.Combine(Application.StartupPath, "AIFP_1.6.00.zip")))
                    Finally
                        WebRequest.DefaultWebProxy = proxy
+                       Directory.Delete(sRoot, True)
                    End Try
                End Sub)
     End Sub
