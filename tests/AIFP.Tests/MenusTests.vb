@@ -188,6 +188,7 @@ Public Class MenusTests
                        Assert.Equal({"Cruise speeds restored"}, Answering("OK", Sub() dlg.btnScan.PerformClick()))
                        Assert.Equal(450, f.GetCruiseSpeedByRefNo_AC(7))
                    Finally
+                       CollectAircraft.bRestoreCruiseSpeed = False
                        dlg.Dispose()
                        f.sPath_FS9 = sOldFS9
                        f.ClearList_AC()
@@ -427,6 +428,7 @@ Public Class MenusTests
                    Assert.True(ap.chkFSX.Checked)
                    Assert.False(ap.chkFS9.Checked)
                    ap.Dispose()
+                   AirportEditor.sLastAirportEdit_FSVer = ""
                End Sub)
     End Sub
 
@@ -455,6 +457,7 @@ Public Class MenusTests
                        Utilities.ReadTextFile_List(sDat, f.listUTCOffsets)
                        f.listUTCOffsets.Sort(New Global.AIFP.AIFP.AsciiCompare)
                        tz.Dispose()
+                       TimezoneEditor.sOpeningICAO = ""
                    End Try
                End Sub)
     End Sub
