@@ -811,6 +811,7 @@ Public Class AirportEditor
                     End If
                 Next i
             End If
+            bFileChanged = False
 
             MsgBox("Updated airport list saved.")
 

@@ -322,6 +322,7 @@ Public Class MenusTests
                                                                           Invoke(ap, "SaveFile")
                                                                       End Sub)
                                            Assert.Equal({"Airport saved/updated", "Updated airport list saved."}, msgs)
+                                           Assert.False(CBool(Field(ap, "bFileChanged")))
                                            ap.Dispose()
                                            Dim sLine = "United Kingdom|England|London|Heathrow Test|"
                                            Assert.Contains(File.ReadAllLines(Path.Combine(Application.StartupPath, "AirportList.dat")), Function(s) s.StartsWith(sLine))
