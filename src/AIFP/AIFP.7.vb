@@ -267,6 +267,7 @@ Partial Public Class AIFP
         Dim bSelect As Boolean = (lbAP.SelectedIndex <> -1)
 
         cmnuAP_AirportEditor.Enabled = bSelect
+        cmnuAP_TimeOffset.Enabled = bSelect
     End Sub
 
     Private Sub cmnuAP_AirportEditor_Click(sender As Object, e As EventArgs) Handles cmnuAP_AirportEditor.Click

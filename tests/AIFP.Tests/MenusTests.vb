@@ -434,6 +434,18 @@ Public Class MenusTests
     End Sub
 
     <Fact>
+    Public Sub AirportContextMenuNeedsASelectedAirport()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   f.lbAP.SelectedIndex = -1
+                   Invoke(f, "cmnuAP_Opening", f.cmnuAP, New ComponentModel.CancelEventArgs)
+                   Assert.False(f.cmnuAP_AirportEditor.Enabled)
+                   Assert.False(f.cmnuAP_TimeOffset.Enabled)
+                   f.cmnuAP_TimeOffset.PerformClick()
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub TimezoneEditorSavesToTimezoneDat()
         Ui.Run(Sub()
                    Dim f = Ui.MainForm()
