@@ -794,7 +794,7 @@ Public Class AirportEditor
         If Utilities.WriteTextFile_List(Application.StartupPath & "\AirportList.dat", AIFP.listAirportList) AndAlso
             Utilities.WriteTextFile_List(Application.StartupPath & "\AirportList-Updates.dat", listUpdates) AndAlso
             Utilities.WriteTextFile_List(Application.StartupPath & "\ICAO-IATA.dat", listICAO_IATA) Then
-            'remove already assigned airports from Airports_temp.dat and its loaded list
+            'remove already assigned airports from Airport_Temp.dat and its loaded list
             If Utilities.ReadTextFile_List(Application.StartupPath & "\Airport_Temp.dat", listU2) Then
                 For i = AIFP.listAirports_Temp.Count - 1 To 0 Step -1
                     s = AIFP.listAirports_Temp(i).Trim

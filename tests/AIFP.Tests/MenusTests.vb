@@ -154,6 +154,7 @@ Public Class MenusTests
                    Dim dlg As New CollectAircraft
                    dlg.Show()
                    Try
+                       Assert.Equal(1, AircraftCfg.IsAircraftFolder(Path.Combine(sRoot, "Aircraft", "B737")))   ' what Select offers
                        dlg.rbFS9.Checked = True
                        dlg.rbFS9.PerformClick()
                        dlg.btnScan.PerformClick()
