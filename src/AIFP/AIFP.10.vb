@@ -761,7 +761,7 @@ ExitProc:
         cbAC.Text = sText
     End Sub
 
-    Public Sub cbAC_Dropdown(ByVal sender As Object, ByVal e As EventArgs)
+    Public Sub cbAC_Dropdown(ByVal sender As Object, ByVal e As EventArgs) Handles cbAC.DropDown
         cbAC.ForeColor = Color.Black
     End Sub
 

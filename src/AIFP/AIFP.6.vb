@@ -416,7 +416,7 @@ NoPath:
         End If
     End Sub
 
-    Private Sub btnFPSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFPAdd.Click, btnFPInsert.Click
+    Private Sub btnFPSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFPAdd.Click, btnFPInsert.Click, btnFPSave.Click
         Dim nListActionType As Integer
         If sender Is btnFPAdd Then
             nListActionType = 1

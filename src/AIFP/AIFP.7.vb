@@ -331,7 +331,7 @@ Partial Public Class AIFP
 
     ' Execute code when dropdown lists' selected index changes
 
-    Private Sub cbAC_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cbAC_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbAC.SelectedIndexChanged
 
         BaseDataChanged()                           ' base data may have changed
         ' Runs after BaseDataChanged so the distance and ETA use the newly selected aircraft.
@@ -342,7 +342,7 @@ Partial Public Class AIFP
 
     ' Execute code if listboxes' selections change, either from keyboard, mouse clicks or programatically
 
-    Private Sub lbAP_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub lbAP_MouseDown(sender As Object, e As MouseEventArgs) Handles lbAP.MouseDown
         Dim nIndex As Integer
 
         If (e.Button = Windows.Forms.MouseButtons.Right) Then       ' if right-click
@@ -370,7 +370,7 @@ Partial Public Class AIFP
 
     ' Execute code if listboxes dbl-clicked
 
-    Private Sub lbAP_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub lbAP_DoubleClick(sender As Object, e As EventArgs) Handles lbAP.DoubleClick
         Dim AP As APListItem                            ' listbox item
         Dim sMsg As String                              ' message to display
         Dim asAP_Data() As String                       ' data from Airport xref file by ICAO
@@ -444,7 +444,7 @@ Partial Public Class AIFP
         ListChanged_FP(0)
     End Sub
 
-    Private Sub lbFP_MouseMove(sender As Object, e As MouseEventArgs)
+    Private Sub lbFP_MouseMove(sender As Object, e As MouseEventArgs) Handles lbFP.MouseMove
         Dim nHoverIndex As Integer
         Dim oHoverPoint As New Point(e.X, e.Y)
         Dim ToolTipFP As New ToolTip
@@ -469,14 +469,14 @@ Partial Public Class AIFP
         End If
     End Sub
 
-    Private Sub lbLegs_DoubleClick(sender As Object, e As MouseEventArgs)
+    Private Sub lbLegs_DoubleClick(sender As Object, e As MouseEventArgs) Handles lbLegs.MouseDoubleClick
         If (lbLegs.Items.Count > 0) AndAlso (CheckMultListItemsSelected_LG(True) <> -1) Then
             ParseLeg()                                          ' open selected leg in editor
             tbFN.Focus()
         End If
     End Sub
 
-    Private Sub lbLegs_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub lbLegs_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lbLegs.SelectedIndexChanged
         Dim nCurrentLegIndex As Integer                         ' index of current leg in list
 
         ' An empty destination ICAO marks the leg being edited as blank.
@@ -535,11 +535,11 @@ Partial Public Class AIFP
         RefreshList_AC(-1)                                          ' refresh the A/C list in new format
     End Sub
 
-    Private Sub tbTailNumber_TextChanged(sender As Object, e As EventArgs)
+    Private Sub tbTailNumber_TextChanged(sender As Object, e As EventArgs) Handles tbTailNumber.TextChanged
         BaseDataChanged()
     End Sub
 
-    Private Sub tbTailNumber_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbTailNumber_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbTailNumber.LostFocus
         Dim sMsg As String = tbTailNumber.Text
 
         If (Not sMsg = "") Then
@@ -554,11 +554,11 @@ Partial Public Class AIFP
         End If
     End Sub
 
-    Private Sub tbLevel_TextChanged(sender As Object, e As EventArgs)
+    Private Sub tbLevel_TextChanged(sender As Object, e As EventArgs) Handles tbLevel.TextChanged
         BaseDataChanged()
     End Sub
 
-    Private Sub tbLevel_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbLevel_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbLevel.LostFocus
         Dim nLevel As Integer
         Dim sMsg As String = tbLevel.Text
 
@@ -577,12 +577,12 @@ Partial Public Class AIFP
 
     ' Leg Builder Form text boxes' code
 
-    Private Sub chkDOW_TNG_CheckedChanged(sender As Object, e As EventArgs) Handles chkTNG.CheckedChanged, chkWed.CheckedChanged, chkSat.CheckedChanged, chkFri.CheckedChanged, chkThu.CheckedChanged
+    Private Sub chkDOW_TNG_CheckedChanged(sender As Object, e As EventArgs) Handles chkTNG.CheckedChanged, chkWed.CheckedChanged, chkSat.CheckedChanged, chkFri.CheckedChanged, chkThu.CheckedChanged, chkSun.CheckedChanged, chkMon.CheckedChanged, chkTue.CheckedChanged
         EnableLegSaveButton()                               ' adding day affects distance calc and change tracking
         GetOrigAP(-1)                                       ' changing days needs to update destination list
     End Sub
 
-    Private Sub chkDOW_Click(sender As Object, e As EventArgs) Handles chkWed.Click, chkSat.Click, chkFri.Click, chkThu.Click
+    Private Sub chkDOW_Click(sender As Object, e As EventArgs) Handles chkWed.Click, chkSat.Click, chkFri.Click, chkThu.Click, chkSun.Click, chkMon.Click, chkTue.Click
         Dim i As Integer = -1
 
         ' With consolidation on, dropped days are handled elsewhere, so nothing is selected here.
@@ -648,13 +648,13 @@ Partial Public Class AIFP
         End If
     End Sub
 
-    Private Sub tbLeg_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbLeg_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tbFN.TextChanged, tbDepTime.TextChanged, tbUserETA.TextChanged, tbAlt.TextChanged
         If (Not bParsingLeg) Then                       ' ignore changes from code that causes text change
             EnableLegSaveButton()                       ' if changed, can save to list from editor
         End If
     End Sub
 
-    Private Sub tbDepTime_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbDepTime_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbDepTime.LostFocus
         Dim nDepTime As Integer
         Dim nRepeat As Integer                              ' repeat period
         Dim sMsg As String = tbDepTime.Text                 ' message to display
@@ -683,7 +683,7 @@ Partial Public Class AIFP
         End If
     End Sub
 
-    Private Sub tbUserETAe_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbUserETAe_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbUserETA.LostFocus
         Dim sEnt As String = tbUserETA.Text.Trim    ' message to display/user entered time
         Dim nCheck As Integer                       ' position of "+" or "-" suffix, if present
         Dim nMax As Integer                         ' max legal time, 1440 for weekly repeat flights
@@ -744,7 +744,7 @@ Partial Public Class AIFP
         End If
     End Sub
 
-    Private Sub tbAirport_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tbAirport_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tbOrig.TextChanged, tbDest.TextChanged
         Dim sAirportList() As String
         Dim bMatch As Boolean
         Dim bMatchICAO As Boolean

@@ -19,7 +19,7 @@ Partial Public Class AIFP
 
 #Region "Leg Data from user entry"
 
-	Private Sub tbAirports_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub tbAirports_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbOrig.LostFocus, tbDest.LostFocus
 		Dim sDes As String
 		Dim nIndex_AP As Integer
 		Dim nIndex_APL As Integer
@@ -115,7 +115,7 @@ Partial Public Class AIFP
 
 	End Sub
 	
-	Private Sub tbAlt_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub tbAlt_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbAlt.LostFocus
 
 		Dim msg As String
 		If (tbAlt.Text <> "") Then
@@ -126,7 +126,7 @@ Partial Public Class AIFP
 		End If
 	End Sub
 	
-	Private Sub tbFN_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub tbFN_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbFN.LostFocus
 		Dim msg As String = tbFN.Text
 		
 		If (msg <> "") Then
@@ -353,7 +353,7 @@ Partial Public Class AIFP
 #End Region
 #Region "Leg Listbox"
 
-	Private Sub OnDrawItem_Legs(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+	Private Sub OnDrawItem_Legs(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles lbLegs.DrawItem
 
 		Dim lg As New LGListItem()
 		Dim rect As Rectangle
