@@ -90,6 +90,7 @@ Partial Public Class AIFP
         bCurrentFPWeekRepeat = False
         currentFP = Nothing
         sStartsAtAirport_ICAO = ""
+        tbLevel.Text = "1"
         ClearLegData()
         lbLegs.Items.Clear()
         ListChanged_LG(-1)
@@ -100,7 +101,6 @@ Partial Public Class AIFP
     ''' </summary>
     ''' <remarks>Executed when one of the "New Leg" buttons on the flight plan or legs pages is selected.</remarks>
     Private Sub ClearLegData()
-        tbLevel.Text = "1"
         tbFN.Text = ""
         tbDepTime.Text = ""
         tbOrig.Text = ""
