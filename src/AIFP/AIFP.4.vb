@@ -820,6 +820,7 @@ Partial Public Class AIFP
         End If
 
         If Not bCheck Then
+            currentLeg = lg     ' Mono raises SelectedIndexChanged before a removed row is gone
             If Not bConsolidate AndAlso nRepeat > 1440 Then
                 bDOWs = New List(Of LGListItem)
                 For nDay = 0 To 6

@@ -395,12 +395,14 @@ NoPath:
             ' Removes from the last selected index to the first, so each removal leaves the lower
             ' indices still to be removed unchanged. If the leg being edited is deleted, the
             ' editor fields are cleared.
+            bParsingLeg = True  ' Mono raises SelectedIndexChanged before a removed row is gone
             For i = indexCol.Count - 1 To 0 Step -1
                 If indexCol.Item(i) = nCurrentLegIndex Then
                     ClearLegData()
                 End If
                 lbLegs.Items.RemoveAt(indexCol.Item(i))
             Next
+            bParsingLeg = False
             ' Selection moves to the row that took the place of the first deleted leg, or to the
             ' new last row. An emptied list gives index -1, which means no selection.
             lbLegs.SelectedIndex = -1

@@ -480,7 +480,7 @@ Partial Public Class AIFP
         Dim nCurrentLegIndex As Integer                         ' index of current leg in list
 
         ' An empty destination ICAO marks the leg being edited as blank.
-        If (currentLeg.Dest_ICAO = "") Then                     ' if currently processing a blank leg and you unselected it from the list
+        If (currentLeg.Dest_ICAO = "" AndAlso Not bParsingLeg) Then   ' if currently processing a blank leg and you unselected it from the list
             nCurrentLegIndex = GetListItemIndexByItem_LG(currentLeg)
             ' Acts only when the selection has moved off the blank leg.
             If (Not nCurrentLegIndex = lbLegs.SelectedIndex) Then

@@ -491,7 +491,6 @@ Partial Public Class AIFP
 				nIndex = lbLegs.Items.Add(leg)
 			Else
 				If (nIndex >= 0) Then
-					currentLeg = leg	' Mono raises SelectedIndexChanged before RemoveAt drops the row
 					lbLegs.Items.RemoveAt(nIndex)
 				Else
 					nIndex = lbLegs.SelectedIndex '...get selected index into the branch to be used in sort later.
