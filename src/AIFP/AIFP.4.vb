@@ -951,7 +951,7 @@ Partial Public Class AIFP
                     If nStartLeg = nLeg Then nStartLeg = nLeg - 1
                     If nStartLeg = -1 Then nStartLeg = lbLegs.Items.Count - 1
 
-                    tbOrig.Text = ValidateAirport(GetDestICAOByIndex_LG(nStartLeg), False, False, False)
+                    tbOrig.Text = ValidateAirport(GetDestICAOByIndex_LG(nStartLeg), True, False, False)
 
                 End If
 
