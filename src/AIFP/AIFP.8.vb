@@ -60,7 +60,7 @@ Partial Public Class AIFP
 				sDes = """" & sAP & """ is not in AirportList.dat, but must be for you to enter it into a flightplan ."
 				sICAO = GetAirportICAO(sAP)
 				' BinarySearch requires listAirports_Temp to be sorted with AsciiCompare.
-				If (listAirports_Temp.BinarySearch(GetAirportICAO(sAP), New AsciiCompare()) < 0) Then
+				If (listAirports_Temp.BinarySearch(GetAirportICAO(sAP), New AsciiCompare()) >= 0) Then
 					sDes &= "Positional information from an earlier operation is available, but may not be reliable. The Airport Editor will be opened to allow you to confirm it."
 				Else
 					sICAO = sAP
