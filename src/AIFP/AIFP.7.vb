@@ -548,7 +548,7 @@ Partial Public Class AIFP
             ' shown, and focus returns to the box.
             If (Not sMsg = "") Then
                 MsgBox(sMsg)
-                tbTailNumber.Focus()
+                BeginInvoke(New MethodInvoker(Sub() tbTailNumber.Focus()))
                 Exit Sub
             End If
         End If
@@ -568,7 +568,7 @@ Partial Public Class AIFP
             sMsg = ValidateLevel(nLevel)
             If (Not sMsg = "") Then
                 MsgBox(sMsg)
-                tbLevel.Focus()
+                BeginInvoke(New MethodInvoker(Sub() tbLevel.Focus()))
             End If
         End If
         ' Runs whether or not the level passed validation.
@@ -673,12 +673,12 @@ Partial Public Class AIFP
                 ' allows times below it.
                 If (nDepTime > nRepeat) Then
                     MsgBox("Departure time is invalid for the current repeat period")
-                    tbDepTime.Focus()
+                    BeginInvoke(New MethodInvoker(Sub() tbDepTime.Focus()))
                     Exit Sub
                 End If
                 GetLegDistanceAndETA(True)      ' inside the checks to avoid rechecking valid time on move
             Else
-                tbDepTime.Focus()
+                BeginInvoke(New MethodInvoker(Sub() tbDepTime.Focus()))
             End If
         End If
     End Sub
@@ -721,7 +721,7 @@ Partial Public Class AIFP
                         ' or, for a repeat of a day or less, if a suffix was entered.
                         If ((nETAInv > nRepeat) OrElse ((nRepeat <= 1440) AndAlso (nCheck > 0) AndAlso (Not tbUserETA.Text.Trim = "+1"))) Then
                             MsgBox("ETA is invalid for the current repeat period")
-                            tbUserETA.Focus()
+                            BeginInvoke(New MethodInvoker(Sub() tbUserETA.Focus()))
                             bError = True
                         End If
                     ElseIf (nETA < TimeValue(tbDepTime.Text, nRepeat)) AndAlso (tbUserETA.Text.IndexOf("-") < 0) Then  ' if before depart time and not explicitly earlier, assume next day
@@ -738,7 +738,7 @@ Partial Public Class AIFP
                     End If
                 End If
             Else
-                tbUserETA.Focus()
+                BeginInvoke(New MethodInvoker(Sub() tbUserETA.Focus()))
                 Exit Sub
             End If
         End If

@@ -85,7 +85,7 @@ Partial Public Class AIFP
 			' ValidateAirport returning "*" or "" keeps focus in the box instead of using the
 			' text.
 			If (sNew = "*" Or sNew = "") Then
-				tb.Focus()
+				BeginInvoke(New MethodInvoker(Sub() tb.Focus()))
 			Else
 				tb.Text = sNew
 				' Only the origin of the first leg is recorded.
@@ -133,7 +133,7 @@ Partial Public Class AIFP
 			msg = ValidateFN(msg)
 			If (msg <> "") Then
 				MsgBox(msg)
-				tbFN.Focus()
+				BeginInvoke(New MethodInvoker(Sub() tbFN.Focus()))
 			End If
 		End If
 	End Sub
