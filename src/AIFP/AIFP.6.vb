@@ -90,6 +90,7 @@ Partial Public Class AIFP
         bCurrentFPWeekRepeat = False
         currentFP = Nothing
         sStartsAtAirport_ICAO = ""
+        tbLevel.Text = "1"
         ClearLegData()
         lbLegs.Items.Clear()
         ListChanged_LG(-1)
@@ -100,7 +101,6 @@ Partial Public Class AIFP
     ''' </summary>
     ''' <remarks>Executed when one of the "New Leg" buttons on the flight plan or legs pages is selected.</remarks>
     Private Sub ClearLegData()
-        tbLevel.Text = "1"
         tbFN.Text = ""
         tbDepTime.Text = ""
         tbOrig.Text = ""
@@ -395,12 +395,14 @@ NoPath:
             ' Removes from the last selected index to the first, so each removal leaves the lower
             ' indices still to be removed unchanged. If the leg being edited is deleted, the
             ' editor fields are cleared.
+            bParsingLeg = True  ' Mono raises SelectedIndexChanged before a removed row is gone
             For i = indexCol.Count - 1 To 0 Step -1
                 If indexCol.Item(i) = nCurrentLegIndex Then
                     ClearLegData()
                 End If
                 lbLegs.Items.RemoveAt(indexCol.Item(i))
             Next
+            bParsingLeg = False
             ' Selection moves to the row that took the place of the first deleted leg, or to the
             ' new last row. An emptied list gives index -1, which means no selection.
             lbLegs.SelectedIndex = -1
@@ -416,7 +418,7 @@ NoPath:
         End If
     End Sub
 
-    Private Sub btnFPSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFPAdd.Click, btnFPInsert.Click
+    Private Sub btnFPSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFPAdd.Click, btnFPInsert.Click, btnFPSave.Click
         Dim nListActionType As Integer
         If sender Is btnFPAdd Then
             nListActionType = 1

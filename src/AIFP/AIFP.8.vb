@@ -19,7 +19,7 @@ Partial Public Class AIFP
 
 #Region "Leg Data from user entry"
 
-	Private Sub tbAirports_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub tbAirports_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbOrig.LostFocus, tbDest.LostFocus
 		Dim sDes As String
 		Dim nIndex_AP As Integer
 		Dim nIndex_APL As Integer
@@ -60,7 +60,7 @@ Partial Public Class AIFP
 				sDes = """" & sAP & """ is not in AirportList.dat, but must be for you to enter it into a flightplan ."
 				sICAO = GetAirportICAO(sAP)
 				' BinarySearch requires listAirports_Temp to be sorted with AsciiCompare.
-				If (listAirports_Temp.BinarySearch(GetAirportICAO(sAP), New AsciiCompare()) < 0) Then
+				If (listAirports_Temp.BinarySearch(GetAirportICAO(sAP), New AsciiCompare()) >= 0) Then
 					sDes &= "Positional information from an earlier operation is available, but may not be reliable. The Airport Editor will be opened to allow you to confirm it."
 				Else
 					sICAO = sAP
@@ -85,7 +85,7 @@ Partial Public Class AIFP
 			' ValidateAirport returning "*" or "" keeps focus in the box instead of using the
 			' text.
 			If (sNew = "*" Or sNew = "") Then
-				tb.Focus()
+				BeginInvoke(New MethodInvoker(Sub() tb.Focus()))
 			Else
 				tb.Text = sNew
 				' Only the origin of the first leg is recorded.
@@ -115,7 +115,7 @@ Partial Public Class AIFP
 
 	End Sub
 	
-	Private Sub tbAlt_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub tbAlt_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbAlt.LostFocus
 
 		Dim msg As String
 		If (tbAlt.Text <> "") Then
@@ -126,14 +126,14 @@ Partial Public Class AIFP
 		End If
 	End Sub
 	
-	Private Sub tbFN_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub tbFN_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles tbFN.LostFocus
 		Dim msg As String = tbFN.Text
 		
 		If (msg <> "") Then
 			msg = ValidateFN(msg)
 			If (msg <> "") Then
 				MsgBox(msg)
-				tbFN.Focus()
+				BeginInvoke(New MethodInvoker(Sub() tbFN.Focus()))
 			End If
 		End If
 	End Sub
@@ -353,7 +353,7 @@ Partial Public Class AIFP
 #End Region
 #Region "Leg Listbox"
 
-	Private Sub OnDrawItem_Legs(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+	Private Sub OnDrawItem_Legs(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles lbLegs.DrawItem
 
 		Dim lg As New LGListItem()
 		Dim rect As Rectangle
