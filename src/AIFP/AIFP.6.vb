@@ -552,10 +552,7 @@ NoPath:
         Dim bFPListPopulated As Boolean = (lbFP.Items.Count > 0)
         mnuFP_New.Enabled = bFPListPopulated
         mnuFP_Clear.Enabled = bFPListPopulated
-        mnuFP_Convert.Enabled = (bFPListPopulated AndAlso (bListChanged_FP Or bACListChanged Or _
-                                                           bListChanged_LG Or bNewACList) AndAlso _
-                                                           sCurrentFPFile <> "" AndAlso _
-                                                           sCurrentFPFile.EndsWith("txt", StringComparison.InvariantCultureIgnoreCase))
+        mnuFP_Convert.Enabled = bFPListPopulated
         mnuFP_Validate.Enabled = bFPListPopulated
         mnuFP_Advance.Enabled = bFPListPopulated
         mnuFP_Retard.Enabled = bFPListPopulated

@@ -9,8 +9,8 @@ Namespace AIFP
 Public Class Arr_Dep
 
     ''' <summary>
-    ''' Shared so Open can still read it after the dialog is disposed. In this class it is set only
-    ''' by a double-click.
+    ''' Shared so Open can still read it after the dialog is disposed. Open resets it to -1, and
+    ''' only a double-click sets it.
     ''' </summary>
     Public Shared nFPIndex As Integer
 
@@ -59,13 +59,14 @@ Public Class Arr_Dep
     Private listLegs As New List(Of ADListItem)
 
     ''' <summary>
-    ''' Shows the dialog modally and returns nFPIndex, the lbFP index of the plan last
-    ''' double-clicked.
+    ''' Shows the dialog modally and returns nFPIndex, the lbFP index of the plan double-clicked
+    ''' in this showing, or -1 when none was.
     ''' </summary>
     Public Shared Function Open() As Integer
 
         Dim dlg As New Arr_Dep
 
+        nFPIndex = -1
         ' ShowDialog does not dispose the form when it closes, so it is disposed here.
         dlg.ShowDialog()
         dlg.Dispose()
@@ -441,13 +442,8 @@ Public Class Arr_Dep
             My.Computer.FileSystem.WriteAllText(strFileName, strOutput, False)
 
             Beep()
-            Dim pr As New System.Diagnostics.Process()
-
-            pr.EnableRaisingEvents = True
-            ' Starting a .txt file path opens it in the program associated with text files.
-            pr.StartInfo.FileName = strFileName
-            pr.StartInfo.WindowStyle = ProcessWindowStyle.Normal
-            pr.Start()
+            ' Opens the file in the program associated with text files.
+            Utilities.ShellOpen(strFileName)
 
         Else
 

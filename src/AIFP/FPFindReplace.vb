@@ -134,7 +134,7 @@ Public Class FPFindReplace
                     MsgBox("Value must start with either ""I"" or ""V"".")
                     AbortIt = True
                 End If
-            ElseIf Fld = FPBASE_REPEAT Then
+            ElseIf Fld = FPLEG_START + FPLEG_FR Then
                 If Temp.Equals("f", StringComparison.InvariantCultureIgnoreCase) OrElse Temp.Equals("r", StringComparison.InvariantCultureIgnoreCase) Then
                     Temp = Temp.ToUpper()
                 Else

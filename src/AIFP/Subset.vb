@@ -594,10 +594,9 @@ Public Class Subset
                     If rbAP.Checked Then
                         nNoOfLegs = FPItem.Legs.Count
                         For nLeg = 0 To nNoOfLegs - 1
-                            ' The key gets a trailing space, so it matches only if the entries in
-                            ' sListOfICAO are stored in that same form. BinarySearch also needs
-                            ' the list sorted in default string order, or matches can be missed.
-                            If sListOfICAO.BinarySearch(FPItem.Legs.Item(nLeg).Dest_ICAO & " ") >= 0 Then Exit For
+                            ' sListOfICAO holds bare ICAOs in AsciiCompare order, so it is
+                            ' searched with that comparer.
+                            If sListOfICAO.BinarySearch(FPItem.Legs.Item(nLeg).Dest_ICAO, New AIFP.AsciiCompare) >= 0 Then Exit For
                         Next
                         ' After a For loop that ends without Exit For, nLeg equals nNoOfLegs, so
                         ' this is true only if some leg's destination is selected. nLeg is then
@@ -626,7 +625,7 @@ Public Class Subset
                             ' loop. After a removal nIndex is not advanced, since the following
                             ' leg has shifted into that slot.
                             Do While nIndex <= FPItem.Legs.Count - 1
-                                If sListOfICAO.BinarySearch(FPItem.Legs.Item(nIndex).Dest_ICAO & " ") >= 0 Then      'find next destination in list
+                                If sListOfICAO.BinarySearch(FPItem.Legs.Item(nIndex).Dest_ICAO, New AIFP.AsciiCompare) >= 0 Then      'find next destination in list
 
                                     'if leg is a dest to be excluded, give altitude and dep. time to next leg, then delete leg 
                                     If nIndex < FPItem.Legs.Count - 1 Then    'if it's not the last leg in the fp, note index for following leg
@@ -709,10 +708,10 @@ Public Class Subset
 
                     ' In Inclusive or aircraft mode, an airport is removed when no kept plan uses
                     ' it. In Exclusive airport mode, it is removed when it is one of the selected
-                    ' airports. Both lookups append a trailing space and use BinarySearch, so both
-                    ' lists must be sorted and hold entries in that form. The loop runs backwards
-                    ' for the same reason as the plan loop.
-                    If ((rbInc.Checked Or rbAC.Checked) AndAlso sListOfItemsUsed_AP.BinarySearch(My.Forms.AIFP.GetListItemByIndex_AP(nIndex).ICAO & " ") < 0) Or (rbExc.Checked AndAlso sListOfICAO.BinarySearch(My.Forms.AIFP.ExtractAPDes((My.Forms.AIFP.lbAP.Items.Item(nIndex).ToString)) & " ") >= 0) Then
+                    ' airports. Both lists hold bare ICAOs in AsciiCompare order, so both lookups
+                    ' search by ICAO with that comparer. The loop runs backwards for the same
+                    ' reason as the plan loop.
+                    If ((rbInc.Checked Or rbAC.Checked) AndAlso sListOfItemsUsed_AP.BinarySearch(My.Forms.AIFP.GetListItemByIndex_AP(nIndex).ICAO, New AIFP.AsciiCompare) < 0) Or (rbExc.Checked AndAlso sListOfICAO.BinarySearch(My.Forms.AIFP.GetListItemByIndex_AP(nIndex).ICAO, New AIFP.AsciiCompare) >= 0) Then
                         My.Forms.AIFP.DeleteListItemByIndex_AP(nIndex)
                     End If
                 Next
