@@ -483,7 +483,7 @@ Partial Public Class AIFP
             listMissingACs.Clear()
             For Each sTemp In listUsedACs
                 Dim j As Integer
-                For j = cbAC.Items.Count - 1 To 1 Step -1
+                For j = cbAC.Items.Count - 1 To 0 Step -1
                     If sTemp = CType(cbAC.Items(j), ACListItem).RefNo Then
                         Exit For
                     End If

@@ -672,9 +672,9 @@ NoPath:
                 leg = FP.Legs(nACLegCt)
                 If leg.Dest_HasUTCOffset Then
                     ' At an airport with UTC offsets, the shift is the difference between its
-                    ' summer and standard offsets, not a flat hour. Advancing uses summer minus
-                    ' standard, and retarding uses the reverse.
-                    If nAdjustmentInMinutes < 0 Then
+                    ' summer and standard offsets, not a flat hour. Like the flat hour, advancing
+                    ' uses standard minus summer, and retarding uses the reverse.
+                    If nAdjustmentInMinutes > 0 Then
                         nUTCOffset = leg.Dest_UTCOffset_Sum - leg.Dest_UTCOffset_Std
                     Else
                         nUTCOffset = leg.Dest_UTCOffset_Std - leg.Dest_UTCOffset_Sum
@@ -693,7 +693,7 @@ NoPath:
                     ' and is carried into the next iteration, where it shifts the next departure
                     ' from that same airport.
                     If leg.Dest_HasUTCOffset Then
-                        If nAdjustmentInMinutes < 0 Then
+                        If nAdjustmentInMinutes > 0 Then
                             nUTCOffset = leg.Dest_UTCOffset_Sum - leg.Dest_UTCOffset_Std
                         Else
                             nUTCOffset = leg.Dest_UTCOffset_Std - leg.Dest_UTCOffset_Sum
