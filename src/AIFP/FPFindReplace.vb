@@ -42,7 +42,7 @@ Public Class FPFindReplace
 
         Dim I As Integer
         For I = 0 To UBound(Ind)
-            Me.cbField.Items.Add(New FindInFP(Ind(I), Names(I)))
+            Me.cbField.Items.Add(New FindInFP(Ind(I), Names(I)) With {.Numeric = Numeric(I)})
         Next I
 
         rbEQ.Checked = True

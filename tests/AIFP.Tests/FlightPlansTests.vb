@@ -1,0 +1,389 @@
+Imports AIFP
+
+''' <summary>
+''' The Flight Plans menu, the plan list's context menu and their dialogs (Subset, Arr_Dep,
+''' FPFindReplace, FPTextEditor), on a small file set loaded through the program's own loader.
+''' </summary>
+Public Class FlightPlansTests
+
+    Private Shared ReadOnly PlanLines() As String = {
+        "//FSXDAYS=FALSE",
+        "AC#1,G-AAAA,100%,24Hr,IFR,08:00,09:00,310,F,100,EGLL,10:00,11:30,330,F,101,LFPG",
+        "AC#2,G-BBBB,100%,24Hr,IFR,07:00,08:30,350,F,200,EHAM,09:30,11:00,350,F,201,WMKK,12:00,13:00,200,F,202,EGLL",
+        "// comment line",
+        "AC#1,G-CCCC,50%,Week,IFR,1/06:00,1/07:00,200,R,300,VHHX,1/08:00,1/09:00,200,R,301,KJFK",
+        "AC#9,N-DDDD,100%,12Hr,VFR,02:00,03:00,50,F,400,EGKK,04:00,05:00,50,F,401,KLAX"}
+
+    ''' <summary>Writes the file set and loads it as File / Reload does; returns the main form.</summary>
+    Private Shared Function LoadSet() As Global.AIFP.AIFP
+        Dim f = Ui.MainForm()
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "aifp-fp6")
+        Directory.CreateDirectory(sDir)
+        File.WriteAllText(Path.Combine(sDir, "Aircraft_T6.txt"), "AC#1,250,""Boeing Test""" & vbCrLf &
+                          "AC#2,240,""Airbus Test""" & vbCrLf & "AC#3,120,""Cessna Test""" & vbCrLf)
+        File.WriteAllText(Path.Combine(sDir, "Airports_T6.txt"), "EGLL,N51* 28.65000',W000* 27.68000',82" & vbCrLf)
+        File.WriteAllLines(Path.Combine(sDir, "Flightplans_T6.txt"), PlanLines)
+        f.GetDataFromFile(Path.Combine(sDir, "Flightplans_T6.txt").Replace("/", "\"), False, "", "", True)
+        Application.DoEvents()
+        Assert.Equal(5, f.lbFP.Items.Count)
+        Return f
+    End Function
+
+    ''' <summary>Leaves the shared main form with empty, unchanged lists.</summary>
+    Private Shared Sub Clean(ByVal f As Global.AIFP.AIFP)
+        f.lbFP.Items.Clear()
+        f.lbAP.Items.Clear()
+        f.ClearList_AC()
+        f.ListChanged_FP(-1)
+        f.ListChanged_AC(-1)
+        For Each r In Application.OpenForms.OfType(Of Report).ToList()
+            r.Close()
+        Next
+    End Sub
+
+    ''' <summary>Opens the Flight Plans menu, as a user does before picking an item, then picks it.</summary>
+    Private Shared Sub Pick(ByVal f As Global.AIFP.AIFP, ByVal item As ToolStripMenuItem)
+        f.mnuFP.ShowDropDown()
+        f.mnuFP.HideDropDown()
+        item.PerformClick()
+    End Sub
+
+    Private Shared Function Plan(ByVal f As Global.AIFP.AIFP, ByVal n As Integer) As FPListItem
+        Return CType(f.lbFP.Items(n), FPListItem)
+    End Function
+
+    ''' <summary>Answers the next modal message boxes in turn, from a timer on the UI thread.</summary>
+    Private Shared Sub Answer(ParamArray replies() As DialogResult)
+        Dim n As Integer = 0
+        Dim last As Form = Nothing
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If frm.GetType().Name = "MessageBoxForm" AndAlso frm IsNot last Then
+                                       last = frm
+                                       frm.DialogResult = replies(n)
+                                       n += 1
+                                       If n = replies.Length Then t.Stop()
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+    End Sub
+
+    ''' <summary>Closes the next modal dialog of type T once it is shown, after running look on it.</summary>
+    Private Shared Sub CloseWhenShown(Of T As Form)(Optional ByVal look As Action(Of T) = Nothing)
+        Dim tmr As New Timer With {.Interval = 50}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As T = Application.OpenForms.OfType(Of T).FirstOrDefault()
+                                 If frm IsNot Nothing AndAlso frm.Visible Then
+                                     tmr.Stop()
+                                     If look IsNot Nothing Then look(frm)
+                                     frm.Close()
+                                 End If
+                             End Sub
+        tmr.Start()
+    End Sub
+
+    ''' <summary>Waits for the non-modal report window and returns its text.</summary>
+    Private Shared Function ReportText() As String
+        For i As Integer = 1 To 100
+            Application.DoEvents()
+            Dim r As Report = Application.OpenForms.OfType(Of Report).FirstOrDefault()
+            If r IsNot Nothing Then Return r.tbReport.Text
+            Threading.Thread.Sleep(20)
+        Next
+        Return ""
+    End Function
+
+    Private Shared Sub Invoke(ByVal target As Object, ByVal sMethod As String, ByVal sender As Object)
+        target.GetType().GetMethod(sMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {sender, EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub ClearAsksToSaveThenKeepsAircraft_NewClearsAll()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   f.ListChanged_FP(1)
+                   Answer(DialogResult.Cancel)
+                   Pick(f, f.mnuFP_Clear)
+                   Assert.Equal(5, f.lbFP.Items.Count)
+                   Answer(DialogResult.No)
+                   Pick(f, f.mnuFP_Clear)
+                   Assert.Equal(0, f.lbFP.Items.Count)
+                   Assert.Equal(0, f.lbAP.Items.Count)
+                   Assert.Equal(3, f.cbAC.Items.Count)
+                   f = LoadSet()
+                   Pick(f, f.mnuFP_New)
+                   Assert.Equal(0, f.lbFP.Items.Count)
+                   Assert.Equal(0, f.cbAC.Items.Count)
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SubsetExcludesLegsToSelectedAirport()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   Dim frm As New Subset
+                   frm.Show()
+                   frm.rbAP.Checked = True
+                   frm.lbSubset.SetSelected(frm.lbSubset.FindString("EHAM"), True)
+                   frm.rbExc.Checked = True
+                   Answer(DialogResult.OK, DialogResult.No, DialogResult.No)
+                   frm.btnContinue.PerformClick()
+                   Dim fp = Plan(f, 1)
+                   Assert.Equal("G-BBBB", fp.ACReg)
+                   Assert.Equal({"WMKK", "EGLL"}, fp.Legs.Select(Function(l) l.Dest_ICAO).ToArray())
+                   Assert.Equal(-1, f.GetListIndexByICAO_AP("EHAM"))
+                   Assert.NotEqual(-1, f.GetListIndexByICAO_AP("EGLL"))
+                   frm.Dispose()
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SubsetKeepsOnlyPlansOfSelectedAircraftAndTheirAirports()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   Dim frm As New Subset
+                   frm.Show()
+                   frm.rbAC.Checked = True
+                   frm.lbSubset.SetSelected(frm.lbSubset.FindString("2 -"), True)
+                   frm.rbInc.Checked = True
+                   Answer(DialogResult.OK, DialogResult.No, DialogResult.No)
+                   frm.btnContinue.PerformClick()
+                   Assert.Equal({"G-BBBB"}, f.lbFP.Items.Cast(Of FPListItem).Where(Function(p) p.ACRefNo > 0).Select(Function(p) p.ACReg).ToArray())
+                   Assert.Equal({"EGLL", "EHAM", "WMKK"}, f.lbAP.Items.Cast(Of APListItem).Select(Function(a) a.ICAO).OrderBy(Function(s) s).ToArray())
+                   frm.Dispose()
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SubsetContinueNeedsListTypeAndMode()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   Dim frm As New Subset
+                   frm.Show()
+                   Assert.False(frm.btnContinue.Enabled)
+                   frm.rbAP.Checked = True
+                   Assert.False(frm.btnContinue.Enabled)
+                   frm.rbInc.Checked = True
+                   Assert.True(frm.btnContinue.Enabled)
+                   frm.Dispose()
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ValidateReportsMissingAirportsAndAircraft()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   For Each sLine In {"AC#1,G-EEEE,100%,24Hr,IFR,08:00,09:00,310,F,500,ZZZZ,10:00,11:00,310,F,501,EGLL",
+                                      "AC#2,G-FFFF,100%,24Hr,IFR,08:00,09:00,310,F,600,EGLL,10:00,11:00,310,F,601,ZZZY"}
+                       Dim fp As New FPListItem
+                       f.FileLineToListItem_FP(sLine, "", fp, True)
+                       f.PutItemIntoList_FP(fp, -1)
+                   Next
+                   Pick(f, f.mnuFP_Validate)
+                   Dim s As String = ReportText()
+                   Assert.Contains("""ZZZZ""", s)
+                   Assert.Contains("""ZZZY""", s)
+                   Assert.Matches("not in the Aircraft List: \s*9\s", s)
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ConvertForFsxIsOfferedOnLoadedSetAndReplacesRenamedAirports()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   f.mnuFP.ShowDropDown()
+                   Assert.True(f.mnuFP_Convert.Enabled)
+                   f.mnuFP.HideDropDown()
+                   Pick(f, f.mnuFP_Convert)
+                   Dim s As String = ReportText()
+                   Assert.Equal("WMSA", Plan(f, 1).Legs(1).Dest_ICAO)
+                   Assert.Contains("""VHHX"" not available in FSX", s)
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ArrivalsDeparturesBoardDumpAndDoubleClick()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   Dim sBin As String = Path.Combine(Path.GetTempPath(), "aifp-fp6-bin")
+                   Directory.CreateDirectory(sBin)
+                   File.WriteAllText(Path.Combine(sBin, "xdg-open"), "#!/bin/sh" & vbLf)
+                   Process.Start("chmod", "+x """ & Path.Combine(sBin, "xdg-open") & """").WaitForExit()
+                   Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+                   Environment.SetEnvironmentVariable("PATH", sBin & ":" & sPath)
+                   Dim sDump As String = Path.Combine(Application.StartupPath, "Work", "Arrivals and Departures.txt")
+                   File.Delete(sDump)
+                   Dim frm As New Arr_Dep
+                   frm.Show()
+                   frm.lbAirports.SelectedIndex = frm.lbAirports.FindString("EGLL")
+                   Assert.Equal(2, frm.lbArrivals.Items.Count)
+                   Assert.Equal(2, frm.lbDepartures.Items.Count)
+                   frm.btnDump.PerformClick()
+                   Environment.SetEnvironmentVariable("PATH", sPath)
+                   Assert.Contains("Arrivals and departures for EGLL", File.ReadAllText(sDump))
+                   frm.lbDepartures.SelectedIndex = 0
+                   Invoke(frm, "SelectFPFromArrDep", frm.lbDepartures)
+                   Assert.Equal(CType(frm.lbDepartures.Items(0), ADList).FPIndex, Arr_Dep.nFPIndex)
+                   frm.Dispose()
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ArrivalsDeparturesClosedWithoutChoiceOpensNoPlan()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   Arr_Dep.nFPIndex = 1
+                   f.lbFP.SelectedIndex = -1
+                   CloseWhenShown(Of Arr_Dep)()
+                   Pick(f, f.mnuFP_ArrDep)
+                   Assert.Equal(-1, f.lbFP.SelectedIndex)
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FindReplaceOnOneField()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   Dim frm As New FPFindReplace
+                   frm.Show()
+                   frm.cbField.SelectedIndex = 7                       ' Altitude, numeric
+                   Assert.True(frm.rbGT.Enabled)
+                   frm.rbGT.Checked = True
+                   frm.tbFind.Text = "330"
+                   frm.btnFindAll.PerformClick()
+                   Assert.Equal({1}, f.lbFP.SelectedIndices.Cast(Of Integer).ToArray())
+                   frm.cbField.SelectedIndex = 8                       ' ATC Callsign (F/R of a leg)
+                   frm.rbEQ.Checked = True
+                   frm.tbFind.Text = "r"
+                   Invoke(frm, "Field_LostFocus", frm.tbFind)
+                   Assert.Equal("R", frm.tbFind.Text)
+                   frm.btnFindAll.PerformClick()
+                   Assert.Equal({3}, f.lbFP.SelectedIndices.Cast(Of Integer).ToArray())
+                   frm.tbReplace.Text = "f"
+                   Invoke(frm, "Field_LostFocus", frm.tbReplace)
+                   frm.btnReplace.PerformClick()
+                   Assert.Contains(",F,300,", f.ListItemToFileLine_FP(Plan(f, 3), False, False))
+                   Assert.Contains(",F,301,", f.ListItemToFileLine_FP(Plan(f, 3), False, False))
+                   frm.Dispose()
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FindReplaceOffersOrderingOnlyForNumbersAndReplaceOnlyForOnePlan()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   f.lbFP.SelectedIndex = -1
+                   Dim frm As New FPFindReplace
+                   frm.Show()
+                   frm.cbField.SelectedIndex = 1                       ' Tail/Reg #, text
+                   Assert.False(frm.rbLT.Enabled)
+                   Assert.False(frm.rbGT.Enabled)
+                   Assert.True(frm.btnFind.Enabled)
+                   Assert.False(frm.btnReplace.Enabled)
+                   Assert.False(frm.btnFindNext.Enabled)
+                   frm.Dispose()
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TextEditorFormatUndoAddReplace()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   f.lbFP.SelectedIndex = 0
+                   Dim frm As New FPTextEditor
+                   frm.Show()
+                   Dim sShown As String = frm.tbEdit.Text
+                   Assert.StartsWith("AC#1,G-AAAA,100%,24Hr,IFR" & vbCrLf & "(1)", sShown)
+                   frm.tbEdit.Text = sShown.Replace(vbCrLf, " " & vbCrLf)
+                   frm.btnFormat.PerformClick()
+                   Assert.Equal(sShown, frm.tbEdit.Text)
+                   frm.btnUndo.PerformClick()
+                   Assert.Equal(sShown.Replace(vbCrLf, " " & vbCrLf), frm.tbEdit.Text)
+                   frm.btnAdd.PerformClick()
+                   Assert.Equal(6, f.lbFP.Items.Count)
+                   Assert.Equal("G-AAAA", Plan(f, 5).ACReg)
+                   f.lbFP.SelectedIndex = 0
+                   frm.tbEdit.Text = sShown.Replace("G-AAAA", "G-ZZZZ")
+                   frm.btnReplace.PerformClick()
+                   Assert.Equal("G-ZZZZ", Plan(f, 0).ACReg)
+                   Assert.Equal(6, f.lbFP.Items.Count)
+                   frm.Dispose()
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ContextMenuOpensTextEditorAndDeletesSelected()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   f.lbFP.SelectedIndex = 1
+                   f.cmnuFP.Show(f.lbFP, New Drawing.Point(5, 5))
+                   f.cmnuFP.Close()
+                   Dim sShown As String = ""
+                   CloseWhenShown(Of FPTextEditor)(Sub(frm) sShown = frm.tbEdit.Text)
+                   f.cmnuFP_TextEditor.PerformClick()
+                   Assert.StartsWith("AC#2,G-BBBB", sShown)
+                   Answer(DialogResult.OK)
+                   f.cmnuFP_Delete.PerformClick()
+                   Assert.Equal(4, f.lbFP.Items.Count)
+                   Assert.DoesNotContain(f.lbFP.Items.Cast(Of FPListItem), Function(p) p.ACReg = "G-BBBB")
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SelectionJobsAreOfferedOnlyWithAPlanSelected()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   f.lbFP.SelectedIndex = -1
+                   f.mnuFP.ShowDropDown()
+                   Assert.True(f.mnuFP_Subset.Enabled)
+                   Assert.False(f.mnuFP_DeleteSelected.Enabled)
+                   Assert.False(f.mnuFP_TextEditor.Enabled)
+                   f.mnuFP.HideDropDown()
+                   f.cmnuFP.Show(f.lbFP, New Drawing.Point(5, 5))
+                   Assert.False(f.cmnuFP_Delete.Enabled)
+                   Assert.False(f.cmnuFP_TextEditor.Enabled)
+                   f.cmnuFP.Close()
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AdvanceAndRetardShiftTimesByTheAirportsSummerOffset()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   Pick(f, f.mnuFP_Advance)
+                   Dim leg = Plan(f, 0).Legs(0)
+                   Assert.Equal({7 * 60, 8 * 60}, {leg.DepTime, leg.ArrTime})
+                   Pick(f, f.mnuFP_Retard)
+                   leg = Plan(f, 0).Legs(0)
+                   Assert.Equal({8 * 60, 9 * 60}, {leg.DepTime, leg.ArrTime})
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AdjustDayEncodingMovesWeeklyPlansBackADay()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   Pick(f, f.mnuFP_AdjustDays)
+                   Assert.Equal(6 * 60, Plan(f, 3).Legs(0).DepTime)
+                   Assert.Equal(8 * 60, Plan(f, 0).Legs(0).DepTime)
+                   Clean(f)
+               End Sub)
+    End Sub
+End Class
