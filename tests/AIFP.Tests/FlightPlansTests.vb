@@ -143,7 +143,7 @@ Public Class FlightPlansTests
     End Sub
 
     <Fact>
-    Public Sub SubsetKeepsOnlyPlansOfSelectedAircraftAndTheirAirports()
+    Public Sub SubsetKeepsOnlyPlansOfSelectedAircraftAndDeletesTheRest()
         Ui.Run(Sub()
                    Dim f = LoadSet()
                    Dim frm As New Subset
@@ -151,10 +151,36 @@ Public Class FlightPlansTests
                    frm.rbAC.Checked = True
                    frm.lbSubset.SetSelected(frm.lbSubset.FindString("2 -"), True)
                    frm.rbInc.Checked = True
-                   Answer(DialogResult.OK, DialogResult.No, DialogResult.No)
+                   Answer(DialogResult.OK, DialogResult.Yes, DialogResult.Yes)
                    frm.btnContinue.PerformClick()
-                   Assert.Equal({"G-BBBB"}, f.lbFP.Items.Cast(Of FPListItem).Where(Function(p) p.ACRefNo > 0).Select(Function(p) p.ACReg).ToArray())
+                   Assert.Equal({"G-BBBB"}, f.lbFP.Items.Cast(Of FPListItem).Select(Function(p) p.ACReg).ToArray())
+                   Assert.Equal({2}, f.cbAC.Items.Cast(Of ACListItem).Select(Function(a) a.RefNo).ToArray())
                    Assert.Equal({"EGLL", "EHAM", "WMKK"}, f.lbAP.Items.Cast(Of APListItem).Select(Function(a) a.ICAO).OrderBy(Function(s) s).ToArray())
+                   frm.Dispose()
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SubsetSelectsAircraftByTypeFromAircraftCfg()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   Dim sFS9 As String = Path.Combine(Path.GetTempPath(), "aifp-fp6-fs9")
+                   For Each ac In {({"B737", "Boeing Test", "atc_airline=Speedbird"}), ({"C172", "Cessna Test", "atc_airline="})}
+                       Directory.CreateDirectory(Path.Combine(sFS9, "Aircraft", ac(0)))
+                       File.WriteAllText(Path.Combine(sFS9, "Aircraft", ac(0), "aircraft.cfg"),
+                                         "[fltsim.0]" & vbCrLf & "title=" & ac(1) & vbCrLf & ac(2) & vbCrLf & "atc_parking_types=GATE" & vbCrLf)
+                   Next
+                   Dim sKeep As String = f.sPath_FS9
+                   f.sPath_FS9 = sFS9.Replace("/", "\")
+                   f.chkTarget_FS9.Checked = True
+                   Dim frm As New Subset
+                   frm.Show()
+                   frm.rbAC.Checked = True
+                   frm.chkAC_Airline.Checked = True
+                   f.sPath_FS9 = sKeep
+                   f.chkTarget_FS9.Checked = False
+                   Assert.Equal({"1 - Boeing Test"}, frm.lbSubset.SelectedItems.Cast(Of String).Select(Function(x) x.Trim.Substring(0, 15)).ToArray())
                    frm.Dispose()
                    Clean(f)
                End Sub)
