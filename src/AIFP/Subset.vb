@@ -115,6 +115,8 @@ Public Class Subset
 
     Private Sub rbOrderBy_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbOrderBy_1.CheckedChanged, rbOrderBy_2.CheckedChanged
 
+        ' Both buttons raise this; only the one now checked redraws, so the country tree opens once.
+        If Not CType(sender, RadioButton).Checked Then Return
         ' Reset so that DisplayList redraws in the new order.
         bDisplayed = False
         DisplayList()

@@ -187,6 +187,30 @@ Public Class FlightPlansTests
     End Sub
 
     <Fact>
+    Public Sub SubsetByCountryOpensTheAirportTreeOnce()
+        Ui.Run(Sub()
+                   Dim f = LoadSet()
+                   Dim frm As New Subset
+                   frm.Show()
+                   frm.rbAP.Checked = True
+                   Dim nShown As Integer = 0
+                   Dim tmr As New Timer With {.Interval = 50}
+                   AddHandler tmr.Tick, Sub()
+                                            For Each tv In Application.OpenForms.OfType(Of Global.AIFP.TreeView).Where(Function(x) x.Visible).ToList()
+                                                nShown += 1
+                                                tv.Close()
+                                            Next
+                                        End Sub
+                   tmr.Start()
+                   frm.rbOrderBy_2.Checked = True
+                   tmr.Stop()
+                   Assert.Equal(1, nShown)
+                   frm.Dispose()
+                   Clean(f)
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SubsetContinueNeedsListTypeAndMode()
         Ui.Run(Sub()
                    Dim f = LoadSet()
