@@ -573,11 +573,12 @@ NoPath:
             End If
             ' Clearing the file name makes the next Save act as Save As.
             sCurrentFPFile = ""
-            lbAP.Items.Clear()
             lbFP.Items.Clear()
             ' A cleared list counts as unchanged.
             ListChanged_FP(-1)
             ClearBaseData()
+            ' Cleared after the editor, which puts the open plan's start airport back while it clears.
+            lbAP.Items.Clear()
         End If
     End Sub
 

@@ -114,8 +114,11 @@ Public Class FlightPlansTests
                    Assert.Equal(0, f.lbAP.Items.Count)
                    Assert.Equal(3, f.cbAC.Items.Count)
                    f = LoadSet()
+                   f.lbFP.SelectedIndex = 1
+                   f.GetType().GetMethod("OpenFPListItem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
                    Pick(f, f.mnuFP_New)
                    Assert.Equal(0, f.lbFP.Items.Count)
+                   Assert.Equal(0, f.lbAP.Items.Count)
                    Assert.Equal(0, f.cbAC.Items.Count)
                    Clean(f)
                End Sub)
