@@ -554,10 +554,7 @@ NoPath:
         Dim bFPListPopulated As Boolean = (lbFP.Items.Count > 0)
         mnuFP_New.Enabled = bFPListPopulated
         mnuFP_Clear.Enabled = bFPListPopulated
-        mnuFP_Convert.Enabled = (bFPListPopulated AndAlso (bListChanged_FP Or bACListChanged Or _
-                                                           bListChanged_LG Or bNewACList) AndAlso _
-                                                           sCurrentFPFile <> "" AndAlso _
-                                                           sCurrentFPFile.EndsWith("txt", StringComparison.InvariantCultureIgnoreCase))
+        mnuFP_Convert.Enabled = bFPListPopulated
         mnuFP_Validate.Enabled = bFPListPopulated
         mnuFP_Advance.Enabled = bFPListPopulated
         mnuFP_Retard.Enabled = bFPListPopulated
@@ -578,11 +575,12 @@ NoPath:
             End If
             ' Clearing the file name makes the next Save act as Save As.
             sCurrentFPFile = ""
-            lbAP.Items.Clear()
             lbFP.Items.Clear()
             ' A cleared list counts as unchanged.
             ListChanged_FP(-1)
             ClearBaseData()
+            ' Cleared after the editor, which puts the open plan's start airport back while it clears.
+            lbAP.Items.Clear()
         End If
     End Sub
 
@@ -677,9 +675,9 @@ NoPath:
                 leg = FP.Legs(nACLegCt)
                 If leg.Dest_HasUTCOffset Then
                     ' At an airport with UTC offsets, the shift is the difference between its
-                    ' summer and standard offsets, not a flat hour. Advancing uses summer minus
-                    ' standard, and retarding uses the reverse.
-                    If nAdjustmentInMinutes < 0 Then
+                    ' summer and standard offsets, not a flat hour. Like the flat hour, advancing
+                    ' uses standard minus summer, and retarding uses the reverse.
+                    If nAdjustmentInMinutes > 0 Then
                         nUTCOffset = leg.Dest_UTCOffset_Sum - leg.Dest_UTCOffset_Std
                     Else
                         nUTCOffset = leg.Dest_UTCOffset_Std - leg.Dest_UTCOffset_Sum
@@ -698,7 +696,7 @@ NoPath:
                     ' and is carried into the next iteration, where it shifts the next departure
                     ' from that same airport.
                     If leg.Dest_HasUTCOffset Then
-                        If nAdjustmentInMinutes < 0 Then
+                        If nAdjustmentInMinutes > 0 Then
                             nUTCOffset = leg.Dest_UTCOffset_Sum - leg.Dest_UTCOffset_Std
                         Else
                             nUTCOffset = leg.Dest_UTCOffset_Std - leg.Dest_UTCOffset_Sum
