@@ -820,6 +820,7 @@ Partial Public Class AIFP
         End If
 
         If Not bCheck Then
+            currentLeg = lg     ' Mono raises SelectedIndexChanged before a removed row is gone
             If Not bConsolidate AndAlso nRepeat > 1440 Then
                 bDOWs = New List(Of LGListItem)
                 For nDay = 0 To 6
@@ -950,7 +951,7 @@ Partial Public Class AIFP
                     If nStartLeg = nLeg Then nStartLeg = nLeg - 1
                     If nStartLeg = -1 Then nStartLeg = lbLegs.Items.Count - 1
 
-                    tbOrig.Text = ValidateAirport(GetDestICAOByIndex_LG(nStartLeg), False, False, False)
+                    tbOrig.Text = ValidateAirport(GetDestICAOByIndex_LG(nStartLeg), True, False, False)
 
                 End If
 

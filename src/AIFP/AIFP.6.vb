@@ -90,6 +90,7 @@ Partial Public Class AIFP
         bCurrentFPWeekRepeat = False
         currentFP = Nothing
         sStartsAtAirport_ICAO = ""
+        tbLevel.Text = "1"
         ClearLegData()
         lbLegs.Items.Clear()
         ListChanged_LG(-1)
@@ -100,7 +101,6 @@ Partial Public Class AIFP
     ''' </summary>
     ''' <remarks>Executed when one of the "New Leg" buttons on the flight plan or legs pages is selected.</remarks>
     Private Sub ClearLegData()
-        tbLevel.Text = "1"
         tbFN.Text = ""
         tbDepTime.Text = ""
         tbOrig.Text = ""
@@ -395,12 +395,14 @@ NoPath:
             ' Removes from the last selected index to the first, so each removal leaves the lower
             ' indices still to be removed unchanged. If the leg being edited is deleted, the
             ' editor fields are cleared.
+            bParsingLeg = True  ' Mono raises SelectedIndexChanged before a removed row is gone
             For i = indexCol.Count - 1 To 0 Step -1
                 If indexCol.Item(i) = nCurrentLegIndex Then
                     ClearLegData()
                 End If
                 lbLegs.Items.RemoveAt(indexCol.Item(i))
             Next
+            bParsingLeg = False
             ' Selection moves to the row that took the place of the first deleted leg, or to the
             ' new last row. An emptied list gives index -1, which means no selection.
             lbLegs.SelectedIndex = -1
@@ -416,7 +418,7 @@ NoPath:
         End If
     End Sub
 
-    Private Sub btnFPSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFPAdd.Click, btnFPInsert.Click
+    Private Sub btnFPSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFPAdd.Click, btnFPInsert.Click, btnFPSave.Click
         Dim nListActionType As Integer
         If sender Is btnFPAdd Then
             nListActionType = 1
@@ -552,10 +554,7 @@ NoPath:
         Dim bFPListPopulated As Boolean = (lbFP.Items.Count > 0)
         mnuFP_New.Enabled = bFPListPopulated
         mnuFP_Clear.Enabled = bFPListPopulated
-        mnuFP_Convert.Enabled = (bFPListPopulated AndAlso (bListChanged_FP Or bACListChanged Or _
-                                                           bListChanged_LG Or bNewACList) AndAlso _
-                                                           sCurrentFPFile <> "" AndAlso _
-                                                           sCurrentFPFile.EndsWith("txt", StringComparison.InvariantCultureIgnoreCase))
+        mnuFP_Convert.Enabled = bFPListPopulated
         mnuFP_Validate.Enabled = bFPListPopulated
         mnuFP_Advance.Enabled = bFPListPopulated
         mnuFP_Retard.Enabled = bFPListPopulated
@@ -576,11 +575,12 @@ NoPath:
             End If
             ' Clearing the file name makes the next Save act as Save As.
             sCurrentFPFile = ""
-            lbAP.Items.Clear()
             lbFP.Items.Clear()
             ' A cleared list counts as unchanged.
             ListChanged_FP(-1)
             ClearBaseData()
+            ' Cleared after the editor, which puts the open plan's start airport back while it clears.
+            lbAP.Items.Clear()
         End If
     End Sub
 
@@ -675,9 +675,9 @@ NoPath:
                 leg = FP.Legs(nACLegCt)
                 If leg.Dest_HasUTCOffset Then
                     ' At an airport with UTC offsets, the shift is the difference between its
-                    ' summer and standard offsets, not a flat hour. Advancing uses summer minus
-                    ' standard, and retarding uses the reverse.
-                    If nAdjustmentInMinutes < 0 Then
+                    ' summer and standard offsets, not a flat hour. Like the flat hour, advancing
+                    ' uses standard minus summer, and retarding uses the reverse.
+                    If nAdjustmentInMinutes > 0 Then
                         nUTCOffset = leg.Dest_UTCOffset_Sum - leg.Dest_UTCOffset_Std
                     Else
                         nUTCOffset = leg.Dest_UTCOffset_Std - leg.Dest_UTCOffset_Sum
@@ -696,7 +696,7 @@ NoPath:
                     ' and is carried into the next iteration, where it shifts the next departure
                     ' from that same airport.
                     If leg.Dest_HasUTCOffset Then
-                        If nAdjustmentInMinutes < 0 Then
+                        If nAdjustmentInMinutes > 0 Then
                             nUTCOffset = leg.Dest_UTCOffset_Sum - leg.Dest_UTCOffset_Std
                         Else
                             nUTCOffset = leg.Dest_UTCOffset_Std - leg.Dest_UTCOffset_Sum
