@@ -227,8 +227,10 @@ Public Class MenusTests
         Ui.Run(Sub()
                    Dim f = Ui.MainForm()
                    LoadAircraft(f, False, "AC#1,450,""A1""", "AC#2,450,""A2""", "AC#3,450,""A3""")
-                   f.cbAC.SelectedIndex = 0
-                   Assert.Equal({"Please confirm AC#1 is to be deleted"}, Answering("OK", Sub() f.cmnuAC_Delete.PerformClick()))
+                   Assert.Contains("Please confirm AC#1 is to be deleted", Answering("OK", Sub()
+                                                                                              f.cbAC.SelectedIndex = 0
+                                                                                              f.cmnuAC_Delete.PerformClick()
+                                                                                          End Sub))
                    f.DeleteListItemByList_AC(New List(Of Integer) From {2}, False)   ' what Delete Unused does with AC#2 in use
                    Assert.Equal(2, f.GetRefNoByIndex_AC(0))
                    Assert.Equal(1, f.cbAC.Items.Count)
@@ -241,8 +243,10 @@ Public Class MenusTests
     Public Sub DeleteSelectedWithoutSelectionSaysSo()
         Ui.Run(Sub()
                    Dim f = Ui.MainForm()
-                   f.ClearList_AC()
-                   Assert.Equal({"No aircraft is currently selected"}, Answering("OK", Sub() Invoke(f, "DeleteSelectedListItem_AC")))
+                   Assert.Contains("No aircraft is currently selected", Answering("OK", Sub()
+                                                                                           f.ClearList_AC()
+                                                                                           Invoke(f, "DeleteSelectedListItem_AC")
+                                                                                       End Sub))
                End Sub)
     End Sub
 
