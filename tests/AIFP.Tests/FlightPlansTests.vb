@@ -23,6 +23,9 @@ Public Class FlightPlansTests
                           "AC#2,240,""Airbus Test""" & vbCrLf & "AC#3,120,""Cessna Test""" & vbCrLf)
         File.WriteAllText(Path.Combine(sDir, "Airports_T6.txt"), "EGLL,N51* 28.65000',W000* 27.68000',82" & vbCrLf)
         File.WriteAllLines(Path.Combine(sDir, "Flightplans_T6.txt"), PlanLines)
+        ' A simulator path keeps GetPreferredVersion from asking; no aircraft.cfg is read.
+        f.sPath_FSX = sDir
+        f.bNoFSXcfg = True
         f.GetDataFromFile(Path.Combine(sDir, "Flightplans_T6.txt").Replace("/", "\"), False, "", "", True)
         Application.DoEvents()
         Assert.Equal(5, f.lbFP.Items.Count)
@@ -36,6 +39,8 @@ Public Class FlightPlansTests
         f.ClearList_AC()
         f.ListChanged_FP(-1)
         f.ListChanged_AC(-1)
+        f.sPath_FSX = ""
+        f.bNoFSXcfg = False
         For Each r In Application.OpenForms.OfType(Of Report).ToList()
             r.Close()
         Next
