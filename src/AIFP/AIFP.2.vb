@@ -418,6 +418,7 @@ FilesOK:
         listIni.Add("Target-FSX=" & CStr(chkTarget_FSX.Checked))
         listIni.Add("Use Local Time=" & CStr(chkLocalTime.Checked))
         listIni.Add("Use Summer Time=" & CStr(rbSumTime.Checked))
+        listIni.Add("Consolidate Weekly FPs=" & CStr(chkConsolidate.Checked))
         ' The persisted IATA setting comes from bUseIATA, not from chkUseIATA directly.
         listIni.Add("Use IATA Codes=" & CStr(bUseIATA))
         listIni.Add("Last Compile FS Version=" & CompileDialog.sLastCompile_FSVer)

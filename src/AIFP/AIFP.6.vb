@@ -457,7 +457,7 @@ NoPath:
     ''' <summary>
     ''' Executed when the File menu in the main menu bar is opened.
     ''' </summary>
-    Private Sub mnuFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile.DropDownOpening
         Dim bFPListPopulated As Boolean = (lbFP.Items.Count > 0)
         ' Saving to the current file is allowed only for a .txt plan file with unsaved changes.
         ' Other files must go through Save As.
@@ -482,7 +482,8 @@ NoPath:
     ''' </summary>
     ''' <remarks>Executes the GetDataFromFile function using the last file path and the
     ''' flight plan template.</remarks>
-    Private Sub mnuFile_Open_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Open_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
+        mnuFile_Open.Click, mnuFile_Append.Click
         GetDataFromFile(sLastFPDir, sender Is mnuFile_Append, TEMPLATE_FLIGHTPLANS, "", False)
     End Sub
 
@@ -490,7 +491,7 @@ NoPath:
     ''' Executed when the 'Reload Flight Plans' option is selected.
     ''' </summary>
     ''' <remarks>Calls the ReloadLastFile subroutine.</remarks>
-    Private Sub mnuFile_Reload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Reload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Reload.Click
         ReloadLastFile()
     End Sub
 
@@ -500,7 +501,8 @@ NoPath:
     ''' </summary>
     ''' <remarks>Executes the SaveToFile subroutine, either with the current file name or with 
     ''' an empty one, depending on which option was selected.</remarks>
-    Private Sub mnuFile_Save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
+        mnuFile_Save.Click, mnuFile_SaveAs.Click
         Dim sSaveToFile As String
         If sender Is mnuFile_Save Then
             sSaveToFile = sCurrentFPFile
@@ -515,7 +517,8 @@ NoPath:
     ''' </summary>
     ''' <remarks>Executes the GetDataFromFile function using the last traffic BGL file path and the 
     ''' traffic BGL template.</remarks>
-    Private Sub mnuFile_OpenTrafficbgl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_OpenTrafficbgl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
+        mnuFile_OpenTrafficBGL.Click, mnuFile_AppendTrafficBGL.Click
         GetDataFromFile(sLastTfcFileDir, sender Is mnuFile_AppendTrafficBGL, TEMPLATE_TRAFFIC, "", False)
     End Sub
 
@@ -523,7 +526,8 @@ NoPath:
     ''' Executed when one of the compilation options is selected.
     ''' </summary>
     ''' <remarks>Opens the compile dialog.</remarks>
-    Private Sub mnuFile_Compile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Compile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
+        mnuFile_Compile.Click, mnuFile_CompileRaw.Click, mnuFile_CompileAgain.Click
         If sender Is mnuFile_CompileRaw Then
             bCompileRaw = True
         ElseIf sender Is mnuFile_Compile Then
@@ -537,11 +541,11 @@ NoPath:
     End Sub
 
     Private Sub mnuFile_TrafficFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
-        mnuFile_ValidateFiles.Click, mnuFile_FindFS9Files.Click
+        mnuFile_ValidateFiles.Click, mnuFile_ConvertTraffic.Click, mnuFile_FindFS9Files.Click
         TrafficFiles.ProcessTrafficFiles(sender)
     End Sub
 
-    Private Sub mnuFile_Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuFile_Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_Exit.Click
         ' The form closes only when pending changes have been handled and not cancelled.
         If CheckForChange() Then Me.Close()
     End Sub

@@ -279,7 +279,7 @@ Module Compiler
 
                 Next
 
-                DecompileTrafficBGL = False
+                DecompileTrafficBGL = (sError <> "")
 
                 If bCompiledAIFP_Normal Then
                     ' correct the cruise speeds : the .bgl files hold half the cruise speeds
@@ -1308,8 +1308,6 @@ Module Compiler
             iChr += 1
 
         End While
-
-        sString &= vbNullChar
 
     End Sub
 

@@ -144,7 +144,7 @@ Module TrafficFiles
                 sPathDest = BrowseFolders(AIFP.sLastTfcFileDir, "Please select the destination folder for the FSX traffic files")
                 ' An empty result means the folder prompt was cancelled, and nothing else is
                 ' processed after that.
-                If sPathDest = "" Then End
+                If sPathDest = "" Then Exit Sub
             End If
 
             ' Traffic files found or selected for conversion.
