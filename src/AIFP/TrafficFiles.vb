@@ -116,7 +116,7 @@ Module TrafficFiles
         ' The tree calls CheckTrafficFile for each .bgl file to decide whether to offer it.
         TreeView.pQualify_File = New TreeView.ProcessQualify_Dir(AddressOf CheckTrafficFile)
         TreeView.ShowTree()
-        listTrafficFiles.AddRange(TreeView.listSelected)
+        listTrafficFiles = New List(Of String)(TreeView.listSelected)
 
         '***** Process Traffic Files *****
         If listTrafficFiles.Count > 0 Then

@@ -367,6 +367,21 @@ Public Class FilesTests
     End Sub
 
     <Fact>
+    Public Sub ConvertWithNothingChosenAfterAnEarlierRunAsksForNoDestination()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Dim sBgl As String = CompileSet(f, NewDir(), "Traffic_e.bgl")
+                   RunTool(f.mnuFile_FindFS9Files, sBgl, False)
+                   Dim forms As New List(Of String)
+                   WithDialogs(Sub() f.mnuFile_ConvertTraffic.PerformClick(), Function(frm As Form)
+                                                                                 forms.Add(frm.GetType().Name)
+                                                                                 Return False
+                                                                             End Function)
+                   Assert.Equal({"TreeView"}, forms.ToArray())
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ExitAsksAboutChangesThenClosesAndWritesTheIniFile()
         Ui.Run(Sub()
                    Dim f = Ui.MainForm()
