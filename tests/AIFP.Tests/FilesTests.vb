@@ -4,11 +4,22 @@ Imports System.Reflection
 ''' Files menu: file sets, traffic .bgl files, compiling, the traffic-file tools and Exit.
 ''' </summary>
 Public Class FilesTests
+    Implements IDisposable
+    Private Shared ReadOnly dirs As New List(Of String)
+
+    ''' <summary>Deletes the temp folders the test made.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each d As String In dirs
+            Directory.Delete(d, True)
+        Next
+        dirs.Clear()
+    End Sub
 
     ''' <summary>A new temp folder, given with "\" separators as the program builds its paths.</summary>
     Private Shared Function NewDir() As String
         Dim d As String = Path.Combine(Path.GetTempPath(), "aifp4_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(d)
+        dirs.Add(d)
         Return d.Replace("/", "\")
     End Function
 
