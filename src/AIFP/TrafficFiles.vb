@@ -116,7 +116,7 @@ Module TrafficFiles
         ' The tree calls CheckTrafficFile for each .bgl file to decide whether to offer it.
         TreeView.pQualify_File = New TreeView.ProcessQualify_Dir(AddressOf CheckTrafficFile)
         TreeView.ShowTree()
-        listTrafficFiles.AddRange(TreeView.listSelected)
+        listTrafficFiles = New List(Of String)(TreeView.listSelected)
 
         '***** Process Traffic Files *****
         If listTrafficFiles.Count > 0 Then
@@ -144,7 +144,7 @@ Module TrafficFiles
                 sPathDest = BrowseFolders(AIFP.sLastTfcFileDir, "Please select the destination folder for the FSX traffic files")
                 ' An empty result means the folder prompt was cancelled, and nothing else is
                 ' processed after that.
-                If sPathDest = "" Then End
+                If sPathDest = "" Then Exit Sub
             End If
 
             ' Traffic files found or selected for conversion.
