@@ -41,6 +41,10 @@ Public Class MenusTests
             body()
         Finally
             t.Dispose()
+            ' Answered boxes stay in OpenForms until disposed; leave none for other tests' answerers.
+            For Each fm In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm" AndAlso Not x.Visible).ToList()
+                fm.Dispose()
+            Next
         End Try
         Return seen
     End Function
@@ -83,7 +87,7 @@ Public Class MenusTests
                    f.sCurrentACFile = sFile
                    Invoke(f, "mnuAC_SaveAs_Click", f.mnuAC_Save, EventArgs.Empty)
                    Assert.Contains("AC#2,300,""Test Dash 8""", File.ReadAllText(sFile))
-                   f.ClearList_AC()
+                   f.ClearList_AC() : f.ListChanged_AC(-1)
                End Sub)
     End Sub
 
@@ -120,7 +124,7 @@ Public Class MenusTests
                        MessageBox_NonModal.CloseMsgBox()
                        f.sPath_FS9 = sOldFS9
                        f.bBackupFiles = False
-                       f.ClearList_AC()
+                       f.ClearList_AC() : f.ListChanged_AC(-1)
                        Directory.Delete(sRoot, True)
                    End Try
                End Sub)
@@ -167,7 +171,7 @@ Public Class MenusTests
                    Finally
                        dlg.Dispose()
                        f.sPath_FS9 = sOldFS9
-                       f.ClearList_AC()
+                       f.ClearList_AC() : f.ListChanged_AC(-1)
                        Directory.Delete(sRoot, True)
                    End Try
                End Sub)
@@ -192,7 +196,7 @@ Public Class MenusTests
                        CollectAircraft.bRestoreCruiseSpeed = False
                        dlg.Dispose()
                        f.sPath_FS9 = sOldFS9
-                       f.ClearList_AC()
+                       f.ClearList_AC() : f.ListChanged_AC(-1)
                        Directory.Delete(sRoot, True)
                    End Try
                End Sub)
@@ -216,7 +220,7 @@ Public Class MenusTests
                        Assert.Equal(460, f.GetCruiseSpeedByRefNo_AC(1))
                    Finally
                        Environment.SetEnvironmentVariable("PATH", sOldPath)
-                       f.ClearList_AC()
+                       f.ClearList_AC() : f.ListChanged_AC(-1)
                        Directory.Delete(sBin, True)
                    End Try
                End Sub)
@@ -236,6 +240,7 @@ Public Class MenusTests
                    Assert.Equal(1, f.cbAC.Items.Count)
                    Answering("OK", Sub() f.mnuAC_Clear.PerformClick())
                    Assert.Equal(0, f.cbAC.Items.Count)
+                   f.ListChanged_AC(-1)
                End Sub)
     End Sub
 
@@ -244,7 +249,7 @@ Public Class MenusTests
         Ui.Run(Sub()
                    Dim f = Ui.MainForm()
                    Assert.Contains("No aircraft is currently selected", Answering("OK", Sub()
-                                                                                           f.ClearList_AC()
+                                                                                           f.ClearList_AC() : f.ListChanged_AC(-1)
                                                                                            Invoke(f, "DeleteSelectedListItem_AC")
                                                                                        End Sub))
                End Sub)
