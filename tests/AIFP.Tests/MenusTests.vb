@@ -221,6 +221,7 @@ Public Class MenusTests
                    Finally
                        Environment.SetEnvironmentVariable("PATH", sOldPath)
                        f.ClearList_AC() : f.ListChanged_AC(-1)
+                       f.GetType().GetField("bNewACList", ALL).SetValue(f, False)
                        Directory.Delete(sBin, True)
                    End Try
                End Sub)
