@@ -161,9 +161,7 @@ Public Class CompileDialog
     ''' longer than one character names the FSX airport that replaces a stock FS9 one.
     ''' </summary>
     Private Shared Function IsStockAirport(ByVal sICAO As String, ByVal bForFSX As Boolean) As Boolean
-        Dim nIndex As Integer = AIFP.GetAirportIndexByICAO(sICAO)
-        If nIndex = -1 Then Return False
-        Dim sFlag As String = AIFP.listAirportList(nIndex).Split("|"c)(If(bForFSX, 8, 7))
+        Dim sFlag As String = AIFP.GetAirportDataByICAO(sICAO)(If(bForFSX, 8, 7))
         Return sFlag = "*" OrElse (Not bForFSX AndAlso sFlag.Length > 1)
     End Function
 

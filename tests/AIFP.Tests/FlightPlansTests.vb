@@ -76,20 +76,6 @@ Public Class FlightPlansTests
         t.Start()
     End Sub
 
-    ''' <summary>Closes the next modal dialog of type T once it is shown, after running look on it.</summary>
-    Private Shared Sub CloseWhenShown(Of T As Form)(Optional ByVal look As Action(Of T) = Nothing)
-        Dim tmr As New Timer With {.Interval = 50}
-        AddHandler tmr.Tick, Sub()
-                                 Dim frm As T = Application.OpenForms.OfType(Of T).FirstOrDefault()
-                                 If frm IsNot Nothing AndAlso frm.Visible Then
-                                     tmr.Stop()
-                                     If look IsNot Nothing Then look(frm)
-                                     frm.Close()
-                                 End If
-                             End Sub
-        tmr.Start()
-    End Sub
-
     ''' <summary>Waits for the non-modal report window and returns its text.</summary>
     Private Shared Function ReportText() As String
         For i As Integer = 1 To 100
@@ -302,7 +288,7 @@ Public Class FlightPlansTests
                    Dim f = LoadSet()
                    Arr_Dep.nFPIndex = 1
                    f.lbFP.SelectedIndex = -1
-                   CloseWhenShown(Of Arr_Dep)()
+                   Ui.WhenShown(Of Arr_Dep)()
                    Pick(f, f.mnuFP_ArrDep)
                    Assert.Equal(-1, f.lbFP.SelectedIndex)
                    Clean(f)
@@ -391,7 +377,7 @@ Public Class FlightPlansTests
                    f.cmnuFP.Show(f.lbFP, New Drawing.Point(5, 5))
                    f.cmnuFP.Close()
                    Dim sShown As String = ""
-                   CloseWhenShown(Of FPTextEditor)(Sub(frm) sShown = frm.tbEdit.Text)
+                   Ui.WhenShown(Of FPTextEditor)(Sub(frm) sShown = frm.tbEdit.Text)
                    f.cmnuFP_TextEditor.PerformClick()
                    Assert.StartsWith("AC#2,G-BBBB", sShown)
                    Answer(DialogResult.OK)

@@ -11,18 +11,12 @@ Public Class HostTests
 
     ''' <summary>Once the program's folder/airport tree is open, runs work on it, then closes it if still open.</summary>
     Private Shared Sub OnTree(ByVal work As Action(Of Global.AIFP.TreeView))
-        Dim tmr As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler tmr.Tick, Sub()
-                                 Dim tree = Application.OpenForms.OfType(Of Global.AIFP.TreeView)().FirstOrDefault()
-                                 If tree Is Nothing OrElse Not tree.Visible Then Exit Sub
-                                 tmr.Stop()
-                                 Try
-                                     work(tree)
-                                 Catch
-                                 End Try
-                                 If tree.Visible Then tree.Close()
-                             End Sub
-        tmr.Start()
+        Ui.WhenShown(Of Global.AIFP.TreeView)(Sub(tree)
+                                                  Try
+                                                      work(tree)
+                                                  Catch
+                                                  End Try
+                                              End Sub)
     End Sub
 
     ''' <summary>Opens the nodes down a "/" path below the root node, then checks the last and presses the Go button.</summary>

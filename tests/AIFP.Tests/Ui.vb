@@ -35,6 +35,19 @@ Friend Module Ui
         If err IsNot Nothing Then Throw New Exception(err.ToString, err)
     End Sub
 
+    ''' <summary>Once a (modal) form of type T is shown, runs work on it from a UI timer, then closes it if still open.</summary>
+    Public Sub WhenShown(Of T As Form)(Optional ByVal work As Action(Of T) = Nothing)
+        Dim tmr As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                 If frm Is Nothing OrElse Not frm.Visible Then Exit Sub
+                                 tmr.Stop()
+                                 If work IsNot Nothing Then work(frm)
+                                 If frm.Visible Then frm.Close()
+                             End Sub
+        tmr.Start()
+    End Sub
+
     ''' <summary>The program's main form, shown (and so loaded) on first use.</summary>
     Public Function MainForm() As Global.AIFP.AIFP
         Dim f As Global.AIFP.AIFP = Global.My.MyProject.Forms.AIFP
