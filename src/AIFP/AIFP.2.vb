@@ -763,9 +763,9 @@ FilesOK:
                 ListChanged_AC(-1)
             End If
 
-            ' When a traffic or flight plan load reported airports, lbAP is pruned to only those
-            ' airports.
-            If Not bAcIsMissing And listTrafficAPs.Count > 0 Then
+            ' When a traffic or flight plan load (not an append) reported airports, lbAP is pruned
+            ' to only those airports; an append keeps the airports that the earlier plans use.
+            If Not bAcIsMissing And listTrafficAPs.Count > 0 And Not bAppend Then
                 '   remove any surplus APs from lbAP
                 '   If there is a traffic file, and the reference object argument is
                 '   empty, the goal is to delete any APs that do not occur in

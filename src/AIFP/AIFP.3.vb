@@ -709,8 +709,16 @@ Partial Public Class AIFP
             Next
             WriteTextFile_List(sFileACRootName, lines)
         End If
-        SaveToFile = Not bAbort
-        MessageBox_NonModal.MsgBox_NonModal("File-set saved", MsgBoxStyle.OkOnly, CONFIRM_MSG_DURATION, False)
+        ' A cancelled file dialog wrote nothing, so it is no save.
+        SaveToFile = Not bAbort AndAlso (bACOnly OrElse sFileNewPart <> "")
+        If SaveToFile Then
+            ' A written file set leaves the lists unchanged, as a load does.
+            If Not bACOnly Then
+                ListChanged_FP(-1)
+                If sFileACRootName <> "" Then ListChanged_AC(-1)
+            End If
+            MessageBox_NonModal.MsgBox_NonModal("File-set saved", MsgBoxStyle.OkOnly, CONFIRM_MSG_DURATION, False)
+        End If
     End Function
 
 #End Region

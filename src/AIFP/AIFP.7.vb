@@ -138,12 +138,14 @@ Partial Public Class AIFP
                 ListUsedACandAP(FP, nRefNo_AC, Nothing)
             Next
             DeleteListItemByList_AC(nRefNo_AC, False)               ' delete them from list
+            ListChanged_AC(1)
         End If
     End Sub
 
     Private Sub mnuAC_DeleteAll_Click(sender As Object, e As EventArgs) Handles mnuAC_Clear.Click
         If (MsgBox("Please confirm all aircraft are to be deleted from the Aircraft List", vbOKCancel) = vbOK) Then
             ClearList_AC()
+            ListChanged_AC(1)
         End If
     End Sub
 

@@ -94,6 +94,7 @@ Public Class FilesTests
                    Assert.True(f.GetDataFromFile(WriteSet(d, "_z", PLANS_Z), True, "", "", True))
                    Assert.Equal(3, f.lbFP.Items.Count)
                    Assert.Contains("G-EFGH", PlanLines(f)(2))
+                   Assert.NotEqual(-1, f.GetListIndexByICAO_AP("LFPG"))   ' used only by the first set
                    Clean(f)
                End Sub)
     End Sub
@@ -130,6 +131,8 @@ Public Class FilesTests
                    Dim f = Ui.MainForm()
                    Dim d As String = NewDir()
                    OpenSet(f, d)
+                   f.ListChanged_FP(1)
+                   f.ListChanged_AC(1)
                    f.bBackupFiles = True
                    Try
                        f.mnuFile_Save.PerformClick()
@@ -142,6 +145,8 @@ Public Class FilesTests
                    Dim lines = File.ReadAllLines(d & "\Flightplans_x.txt")
                    Assert.Equal("//FSXDAYS=FALSE", lines(0))
                    Assert.StartsWith("AC#1,G-ABCD,50%,24Hr,IFR,08:00,09:10,350,F,100,LFPG", lines(1))
+                   Assert.False(f.lblListChanged_FP.Visible)
+                   Assert.False(f.lblACListChanged.Visible)
                    Clean(f)
                End Sub)
     End Sub
@@ -159,6 +164,9 @@ Public Class FilesTests
                    Assert.Equal(3, File.ReadAllLines(d & "\Airports_new.txt").Length)
                    Assert.Empty(Directory.GetFiles(d.Replace("\", "/"), "*.bak"))
                    Assert.Equal(d & "\Flightplans_new.txt", f.sCurrentFPFile)
+                   Dim bSaved As Boolean = True
+                   WithDialogs(Sub() bSaved = f.SaveToFile("", Nothing, Nothing, False))   ' the save dialog cancelled
+                   Assert.False(bSaved)
                    Clean(f)
                End Sub)
     End Sub

@@ -236,11 +236,17 @@ Public Class MenusTests
                                                                                               f.cbAC.SelectedIndex = 0
                                                                                               f.cmnuAC_Delete.PerformClick()
                                                                                           End Sub))
-                   f.DeleteListItemByList_AC(New List(Of Integer) From {2}, False)   ' what Delete Unused does with AC#2 in use
+                   f.ListChanged_AC(-1)
+                   f.lbFP.Items.Add(New Global.AIFP.FPListItem With {.ACRefNo = 2})
+                   Answering("OK", Sub() f.mnuAC_DeleteUnused.PerformClick())
+                   f.lbFP.Items.Clear()
                    Assert.Equal(2, f.GetRefNoByIndex_AC(0))
                    Assert.Equal(1, f.cbAC.Items.Count)
+                   Assert.True(f.lblACListChanged.Visible)
+                   f.ListChanged_AC(-1)
                    Answering("OK", Sub() f.mnuAC_Clear.PerformClick())
                    Assert.Equal(0, f.cbAC.Items.Count)
+                   Assert.True(f.lblACListChanged.Visible)
                    f.ListChanged_AC(-1)
                End Sub)
     End Sub
