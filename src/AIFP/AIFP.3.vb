@@ -379,6 +379,7 @@ Partial Public Class AIFP
         ProgressBar.CloseProgressBar_1()
         lbFP.EndUpdate()
         lbFP.SelectionMode = SelectionMode.MultiExtended
+        ListChanged_FP(1)
         ListMissingACsAndAPs(Nothing, usedAPs, Nothing, sMissingAPs)
         If sErrMsg <> "" Then
             Dim sMsg As String = _

@@ -709,6 +709,7 @@ NoPath:
                         nUTCOffset = nAdjustmentInMinutes
                     End If
                     leg.ArrTime = (leg.ArrTime + nUTCOffset + FP.Repeat) Mod FP.Repeat
+                    leg.Duration = (leg.ArrTime - leg.DepTime + FP.Repeat) Mod FP.Repeat
                     ' The leg is stored back explicitly so the change reaches the plan whether Leg
                     ' is a structure or a class.
                     FP.Legs.Item(nCurrentLeg) = leg
@@ -728,6 +729,7 @@ NoPath:
         If nCurrentListItem <> -1 Then lbFP.SelectedIndex = nCurrentListItem
         RefreshList_FP()
         GetCurrentFP()
+        ListChanged_FP(1)
     End Sub
 
     Private Sub mnuFP_AdjustFSXDays_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFP_AdjustDays.Click
@@ -743,6 +745,7 @@ NoPath:
             If nFocus <> -1 Then lbFP.SelectedIndex = nFocus
             RefreshList_FP()
             GetCurrentFP()
+            ListChanged_FP(1)
         End If
     End Sub
 #End Region

@@ -257,7 +257,7 @@ Public Class FPFindReplace
 
                 For StartAt = Line To AIFP.lbFP.Items.Count() - 1
 
-                    FileLine = Split(AIFP.ListItemToFileLine_FP(CType(AIFP.lbFP.Items(StartAt), FPListItem), False, False), ",")
+                    FileLine = Split(AIFP.ListItemToFileLine_FP(CType(AIFP.lbFP.Items(StartAt), FPListItem), False, True), ",")
 
                     SrchNum = FileLine.GetUpperBound(0)
                     Default_StartAt = 0

@@ -158,7 +158,7 @@ Public Class FPTextEditor
 
     Private Function MakeTToolsFP(ByRef sText As String) As String
         'remove \r\n, and put the entire FP into one line (one item long) in a flight plan
-        Dim Parts() As String = Split(sText, vbNewLine)
+        Dim Parts() As String = Split(sText.Replace(vbNewLine, vbLf), vbLf)
         Dim sPart As String
         Dim sRet As String = ""
         Dim i As Integer

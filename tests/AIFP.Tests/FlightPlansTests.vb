@@ -11,7 +11,7 @@ Public Class FlightPlansTests
         "AC#1,G-AAAA,100%,24Hr,IFR,08:00,09:00,310,F,100,EGLL,10:00,11:30,330,F,101,LFPG",
         "AC#2,G-BBBB,100%,24Hr,IFR,07:00,08:30,350,F,200,EHAM,09:30,11:00,350,F,201,WMKK,12:00,13:00,200,F,202,EGLL",
         "// comment line",
-        "AC#1,G-CCCC,50%,Week,IFR,1/06:00,1/07:00,200,R,300,VHHX,1/08:00,1/09:00,200,R,301,KJFK",
+        "AC#1,G-CCCC,50%,Week,IFR,1/06:00,1/07:00,200,R,300,VHHX,1/23:00,2/01:00,200,R,301,KJFK",
         "AC#9,N-DDDD,100%,12Hr,VFR,02:00,03:00,50,F,400,EGKK,04:00,05:00,50,F,401,KLAX"}
 
     ''' <summary>Writes the file set and loads it as File / Reload does; returns the main form.</summary>
@@ -57,8 +57,8 @@ Public Class FlightPlansTests
         Return CType(f.lbFP.Items(n), FPListItem)
     End Function
 
-    ''' <summary>Answers the next modal message boxes in turn, from a timer on the UI thread.</summary>
-    Private Shared Sub Answer(ParamArray replies() As DialogResult)
+    ''' <summary>Answers the next modal message boxes in turn, from a timer on the UI thread; returns the timer.</summary>
+    Private Shared Function Answer(ParamArray replies() As DialogResult) As Timer
         Dim n As Integer = 0
         Dim last As Form = Nothing
         Dim t As New Timer With {.Interval = 50}
@@ -74,7 +74,8 @@ Public Class FlightPlansTests
                                Next
                            End Sub
         t.Start()
-    End Sub
+        Return t
+    End Function
 
     ''' <summary>Waits for the non-modal report window and returns its text.</summary>
     Private Shared Function ReportText() As String
@@ -249,6 +250,7 @@ Public Class FlightPlansTests
                    Pick(f, f.mnuFP_Convert)
                    Dim s As String = ReportText()
                    Assert.Equal("WMSA", Plan(f, 1).Legs(1).Dest_ICAO)
+                   Assert.True(f.lblListChanged_FP.Visible)
                    Assert.Contains("""VHHX"" not available in FSX", s)
                    Clean(f)
                End Sub)
@@ -316,9 +318,11 @@ Public Class FlightPlansTests
                    Assert.Equal({3}, f.lbFP.SelectedIndices.Cast(Of Integer).ToArray())
                    frm.tbReplace.Text = "f"
                    Invoke(frm, "Field_LostFocus", frm.tbReplace)
+                   Dim t As Timer = Answer(DialogResult.OK)   ' closes the message box of a plan that fails validation
                    frm.btnReplace.PerformClick()
+                   t.Dispose()
                    Assert.Contains(",F,300,", f.ListItemToFileLine_FP(Plan(f, 3), False, False))
-                   Assert.Contains(",F,301,", f.ListItemToFileLine_FP(Plan(f, 3), False, False))
+                   Assert.Contains(",1/23:00,2/01:00,200,F,301,", f.ListItemToFileLine_FP(Plan(f, 3), False, True))
                    frm.Dispose()
                    Clean(f)
                End Sub)
@@ -351,11 +355,11 @@ Public Class FlightPlansTests
                    frm.Show()
                    Dim sShown As String = frm.tbEdit.Text
                    Assert.StartsWith("AC#1,G-AAAA,100%,24Hr,IFR" & vbCrLf & "(1)", sShown)
-                   frm.tbEdit.Text = sShown.Replace(vbCrLf, " " & vbCrLf)
+                   frm.tbEdit.Text = sShown.Replace(vbCrLf, " " & vbLf)    ' Enter gives a bare LF under Mono
                    frm.btnFormat.PerformClick()
                    Assert.Equal(sShown, frm.tbEdit.Text)
                    frm.btnUndo.PerformClick()
-                   Assert.Equal(sShown.Replace(vbCrLf, " " & vbCrLf), frm.tbEdit.Text)
+                   Assert.Equal(sShown.Replace(vbCrLf, " " & vbLf), frm.tbEdit.Text)
                    frm.btnAdd.PerformClick()
                    Assert.Equal(6, f.lbFP.Items.Count)
                    Assert.Equal("G-AAAA", Plan(f, 5).ACReg)
@@ -413,6 +417,9 @@ Public Class FlightPlansTests
                    Pick(f, f.mnuFP_Advance)
                    Dim leg = Plan(f, 0).Legs(0)
                    Assert.Equal({7 * 60, 8 * 60}, {leg.DepTime, leg.ArrTime})
+                   Assert.True(f.lblListChanged_FP.Visible)
+                   ' From KJFK (summer time) to VHHX (none): only the departure moves.
+                   Assert.Contains("1/05:00,1/07:00,", f.ListItemToFileLine_FP(Plan(f, 3), False, True))
                    Pick(f, f.mnuFP_Retard)
                    leg = Plan(f, 0).Legs(0)
                    Assert.Equal({8 * 60, 9 * 60}, {leg.DepTime, leg.ArrTime})
@@ -426,6 +433,7 @@ Public Class FlightPlansTests
                    Dim f = LoadSet()
                    Pick(f, f.mnuFP_AdjustDays)
                    Assert.Equal(6 * 60, Plan(f, 3).Legs(0).DepTime)
+                   Assert.True(f.lblListChanged_FP.Visible)
                    Assert.Equal(8 * 60, Plan(f, 0).Legs(0).DepTime)
                    Clean(f)
                End Sub)
