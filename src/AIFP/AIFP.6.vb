@@ -796,7 +796,8 @@ NoPath:
     ''' Opens the Airport Editor with the temporary airport list.
     ''' </summary>
     Private Sub mnuAP_ConfirmTemp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAP_ConfirmTemp.Click
-        OpenAirportEditor(listAirports_Temp)
+        ' A copy: saving in the editor removes confirmed airports from listAirports_Temp.
+        OpenAirportEditor(New List(Of String)(listAirports_Temp))
     End Sub
 
     ''' <summary>

@@ -63,6 +63,7 @@ Partial Public Class AIFP
 
         sPath = Application.StartupPath & "\Airport_Temp.dat"
 
+        listAirports_Temp.Clear()
         If ReadTextFile_List(sPath, listIndices_Temp) Then
 
             bIAOBeginsWithNum = False
@@ -75,8 +76,10 @@ Partial Public Class AIFP
                 ' line with no comma whole.
                 sAP = sAP.Substring(0, (sAP & ",").IndexOf(",")).Trim
 
+                ' Airports still missing from AirportList stay temporary; the others are confirmed
+                ' and their lines dropped.
                 If sAP <> "" Then
-                    If GetAirportIndexByICAO(sAP) <> -1 Then
+                    If GetAirportIndexByICAO(sAP) = -1 Then
                         listAirports_Temp.Add(sAP)
                     Else
                         listIndices_Temp.RemoveAt(i)

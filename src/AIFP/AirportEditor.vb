@@ -410,9 +410,8 @@ Public Class AirportEditor
                     If aAP(0) <> "" Then
                         nLat = ValidateDDMMmmPos(aAP(APLIST_LAT), True)
                         nLon = ValidateDDMMmmPos(aAP(APLIST_LON), False)
-                        ' The bulk file elevation is in feet, and 3.28 converts it to the metres
-                        ' held in sElevM, e.g. 1000 ft gives 304.878...
-                        sElevM = Val(aAP(APLIST_ELEV)) / 3.28
+                        ' The list item already holds the bulk file's elevation in metres.
+                        sElevM = Val(aAP(APLIST_ELEV))
                         DisplayPos()
                     End If
                 ElseIf Not bBulkEdit Then

@@ -365,21 +365,51 @@ Public Class MenusTests
         Ui.Run(Sub()
                    Dim f = Ui.MainForm()
                    WithAirportFiles(f, Sub()
-                                           Dim sLine = "KXYZ,N40* 30.00000',W075* 15.00000',1000"
-                                           File.WriteAllText(Path.Combine(Application.StartupPath, "Airport_Temp.dat"), sLine & vbCrLf)
+                                           Dim sLine = "KZZA,N40* 30.00000',W075* 15.00000',1000"
+                                           Dim sTemp = Path.Combine(Application.StartupPath, "Airport_Temp.dat")
+                                           File.WriteAllText(sTemp, sLine & vbCrLf & sLine.Replace("KZZA", "KZZB") & vbCrLf)
+                                           f.MakeAPIndicesLists()
+                                           f.MakeAPIndicesLists()                          ' as at start, then after an editor closes
+                                           Assert.Equal({"KZZA", "KZZB"}, f.listAirports_Temp)
+                                           ' Confirm Temporary Airports: apply and save the first, then go to the next.
+                                           Dim sSeen As String = ""
+                                           Ui.WhenShown(Of AirportEditor)(Sub(ed)
+                                                                              Try
+                                                                                  Do While ed.tbICAO.Text = ""
+                                                                                      Application.DoEvents()
+                                                                                  Loop
+                                                                                  sSeen = ed.tbICAO.Text & ed.tbLat.Text
+                                                                                  ed.chkFS9.Checked = True
+                                                                                  ed.btnApply.PerformClick()
+                                                                                  Invoke(ed, "SaveFile")
+                                                                                  ed.btnNext.PerformClick()
+                                                                                  sSeen &= "/" & ed.tbICAO.Text
+                                                                              Catch ex As Exception
+                                                                                  sSeen &= ex.Message
+                                                                              End Try
+                                                                          End Sub)
+                                           Answering("OK", Sub() f.mnuAP_ConfirmTemp.PerformClick())
+                                           Assert.StartsWith("KZZA", sSeen)
+                                           Assert.Contains("40", sSeen)
+                                           Assert.EndsWith("/KZZB", sSeen)
+                                           Assert.Equal({"KZZB"}, f.listAirports_Temp)
+                                           Assert.Equal({sLine.Replace("KZZA", "KZZB")}, File.ReadAllLines(sTemp))
+                                           ' Bulk Update, new airports and (Update Existing) listed ones, whose feet become metres.
                                            Dim sBulk = Path.Combine(Path.GetTempPath(), "Airports_aifp7.txt")
-                                           File.WriteAllText(sBulk, sLine.Replace("KXYZ", "KXYY") & vbCrLf)
-                                           AirportEditor.listICAO = New List(Of String)
+                                           File.WriteAllText(sBulk, sLine.Replace("KZZA", "KXYY") & vbCrLf & "KSFO,N37* 37.13000',W122* 22.51000',20" & vbCrLf)
+                                           AirportEditor.listICAO = New List(Of String) From {"*"}
                                            Dim ap As New AirportEditor
                                            ap.Show()
-                                           Answering("OK", Sub() Invoke(ap, "GetAirport", "KXYZ", "ICAO", True))
-                                           Assert.Contains("40", ap.tbLat.Text)
-                                           AirportEditor.listICAO = New List(Of String) From {"*"}
                                            Invoke(ap, "LoadAirportOnStartup", Nothing, EventArgs.Empty)
                                            ap.tbAPFile.Text = sBulk
                                            Answering("OK", Sub() Invoke(ap, "GetBulkUpdateFile", sBulk))
                                            Assert.Equal("KXYY", ap.tbICAO.Text)
                                            Assert.Contains("75", ap.tbLon.Text)
+                                           ap.chkReplace.Checked = True
+                                           Answering("OK", Sub() Invoke(ap, "GetBulkUpdateFile", sBulk))
+                                           Answering("OK", Sub() ap.btnNext.PerformClick())
+                                           Assert.Equal("KSFO", ap.tbICAO.Text)
+                                           Assert.Equal("6.10", ap.tbElev.Text)
                                            ap.Dispose()
                                            File.Delete(sBulk)
                                        End Sub)
