@@ -260,12 +260,6 @@ Public Class FlightPlansTests
     Public Sub ArrivalsDeparturesBoardDumpAndDoubleClick()
         Ui.Run(Sub()
                    Dim f = LoadSet()
-                   Dim sBin As String = Path.Combine(Path.GetTempPath(), "aifp-fp6-bin")
-                   Directory.CreateDirectory(sBin)
-                   File.WriteAllText(Path.Combine(sBin, "xdg-open"), "#!/bin/sh" & vbLf)
-                   Process.Start("chmod", "+x """ & Path.Combine(sBin, "xdg-open") & """").WaitForExit()
-                   Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
-                   Environment.SetEnvironmentVariable("PATH", sBin & ":" & sPath)
                    Dim sDump As String = Path.Combine(Application.StartupPath, "Work", "Arrivals and Departures.txt")
                    File.Delete(sDump)
                    Dim frm As New Arr_Dep
@@ -273,8 +267,7 @@ Public Class FlightPlansTests
                    frm.lbAirports.SelectedIndex = frm.lbAirports.FindString("EGLL")
                    Assert.Equal(2, frm.lbArrivals.Items.Count)
                    Assert.Equal(2, frm.lbDepartures.Items.Count)
-                   frm.btnDump.PerformClick()
-                   Environment.SetEnvironmentVariable("PATH", sPath)
+                   Ui.WithXdgOpen("", Sub() frm.btnDump.PerformClick())
                    Assert.Contains("Arrivals and departures for EGLL", File.ReadAllText(sDump))
                    frm.lbDepartures.SelectedIndex = 0
                    Invoke(frm, "SelectFPFromArrDep", frm.lbDepartures)

@@ -208,21 +208,13 @@ Public Class MenusTests
                    Dim f = Ui.MainForm()
                    LoadAircraft(f, False, "AC#1,450,""Test B737 Alpha""")
                    ' An "editor" that takes a second, then changes the cruise speed in the file it is given.
-                   Dim sBin = Path.Combine(Path.GetTempPath(), "aifp7_" & Guid.NewGuid().ToString("N"))
-                   Directory.CreateDirectory(sBin)
-                   File.WriteAllText(Path.Combine(sBin, "xdg-open"), "#!/bin/sh" & vbLf & "sleep 1" & vbLf &
-                       "sed -i 's/AC#1,450/AC#1,460/' ""$(printf '%s' ""$1"" | tr '\\' '/')""" & vbLf)
-                   Process.Start("chmod", "+x " & Path.Combine(sBin, "xdg-open")).WaitForExit()
-                   Dim sOldPath = Environment.GetEnvironmentVariable("PATH")
-                   Environment.SetEnvironmentVariable("PATH", sBin & ":" & sOldPath)
                    Try
-                       f.cmnuAC_TextEditor.PerformClick()
+                       Ui.WithXdgOpen("sleep 1" & vbLf & "sed -i 's/AC#1,450/AC#1,460/' ""$(printf '%s' ""$1"" | tr '\\' '/')""" & vbLf,
+                                      Sub() f.cmnuAC_TextEditor.PerformClick())
                        Assert.Equal(460, f.GetCruiseSpeedByRefNo_AC(1))
                    Finally
-                       Environment.SetEnvironmentVariable("PATH", sOldPath)
                        f.ClearList_AC() : f.ListChanged_AC(-1)
                        f.GetType().GetField("bNewACList", ALL).SetValue(f, False)
-                       Directory.Delete(sBin, True)
                    End Try
                End Sub)
     End Sub

@@ -48,6 +48,22 @@ Friend Module Ui
         tmr.Start()
     End Sub
 
+    ''' <summary>Runs body with an xdg-open made of the given shell lines first on PATH.</summary>
+    Public Sub WithXdgOpen(ByVal sScript As String, ByVal body As Action)
+        Dim sBin As String = Path.Combine(Path.GetTempPath(), "aifp-bin-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sBin)
+        File.WriteAllText(Path.Combine(sBin, "xdg-open"), "#!/bin/sh" & vbLf & sScript)
+        Process.Start("chmod", "+x """ & Path.Combine(sBin, "xdg-open") & """").WaitForExit()
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", sBin & ":" & sPath)
+        Try
+            body()
+        Finally
+            Environment.SetEnvironmentVariable("PATH", sPath)
+            Directory.Delete(sBin, True)
+        End Try
+    End Sub
+
     ''' <summary>The program's main form, shown (and so loaded) on first use.</summary>
     Public Function MainForm() As Global.AIFP.AIFP
         Dim f As Global.AIFP.AIFP = Global.My.MyProject.Forms.AIFP
