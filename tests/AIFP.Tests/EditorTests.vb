@@ -22,10 +22,7 @@ Public Class EditorTests
 
     Private Shared Sub Clean(ByVal f As Global.AIFP.AIFP)
         f.lbLegs.Items.Clear()
-        f.lbFP.Items.Clear()
-        f.lbAP.Items.Clear()
-        f.ClearList_AC()
-        f.ListChanged_FP(-1)
+        Ui.ClearLists(f)
         f.sPath_FSX = ""
         f.chkTarget_FSX.Checked = False
         f.bNoFSXcfg = False

@@ -45,14 +45,6 @@ Public Class FilesTests
         Return sPath
     End Function
 
-    Private Shared Sub Clean(ByVal f As Global.AIFP.AIFP)
-        f.lbFP.Items.Clear()
-        f.lbAP.Items.Clear()
-        f.cbAC.Items.Clear()
-        f.ListChanged_FP(-1)
-        f.ListChanged_AC(-1)
-    End Sub
-
     Private Shared Function PlanLines(ByVal f As Global.AIFP.AIFP) As List(Of String)
         Return f.lbFP.Items.Cast(Of Global.AIFP.FPListItem)().Select(Function(fp) f.ListItemToFileLine_FP(fp, True, True)).ToList()
     End Function
@@ -95,7 +87,7 @@ Public Class FilesTests
                    Assert.Equal(3, f.lbFP.Items.Count)
                    Assert.Contains("G-EFGH", PlanLines(f)(2))
                    Assert.NotEqual(-1, f.GetListIndexByICAO_AP("LFPG"))   ' used only by the first set
-                   Clean(f)
+                   Ui.ClearLists(f)
                End Sub)
     End Sub
 
@@ -104,11 +96,11 @@ Public Class FilesTests
         Ui.Run(Sub()
                    Dim f = Ui.MainForm()
                    OpenSet(f, NewDir())
-                   Clean(f)
+                   Ui.ClearLists(f)
                    f.mnuFile_Reload.PerformClick()
                    Assert.Equal(2, f.lbFP.Items.Count)
                    Assert.Equal(2, f.cbAC.Items.Count)
-                   Clean(f)
+                   Ui.ClearLists(f)
                End Sub)
     End Sub
 
@@ -121,7 +113,7 @@ Public Class FilesTests
                    File.Delete(d & "\Aircraft_x.txt")
                    f.GetDataFromFile(sPath, False, "", "", True)
                    Assert.Equal(0, f.lbFP.Items.Count)
-                   Clean(f)
+                   Ui.ClearLists(f)
                End Sub)
     End Sub
 
@@ -147,7 +139,7 @@ Public Class FilesTests
                    Assert.StartsWith("AC#1,G-ABCD,50%,24Hr,IFR,08:00,09:10,350,F,100,LFPG", lines(1))
                    Assert.False(f.lblListChanged_FP.Visible)
                    Assert.False(f.lblACListChanged.Visible)
-                   Clean(f)
+                   Ui.ClearLists(f)
                End Sub)
     End Sub
 
@@ -167,7 +159,7 @@ Public Class FilesTests
                    Dim bSaved As Boolean = True
                    WithDialogs(Sub() bSaved = f.SaveToFile("", Nothing, Nothing, False))   ' the save dialog cancelled
                    Assert.False(bSaved)
-                   Clean(f)
+                   Ui.ClearLists(f)
                End Sub)
     End Sub
 
@@ -184,7 +176,7 @@ Public Class FilesTests
                    Dim acs = f.cbAC.Items.Cast(Of Global.AIFP.ACListItem)().ToList()
                    Assert.True(Global.AIFP.Compiler.CompileTrafficFile(d & "\Traffic_9.bgl", fps, aps, acs, False))
                    Assert.True(Global.AIFP.Compiler.CompileTrafficFile(d & "\Traffic_X.bgl", fps, aps, acs, True))
-                   Clean(f)
+                   Ui.ClearLists(f)
                    Assert.True(f.GetDataFromFile(d & "\Traffic_9.bgl", False, "", "", True))
                    Assert.Equal(before, PlanLines(f))
                    Assert.Equal(titles, f.cbAC.Items.Cast(Of Global.AIFP.ACListItem)().Select(Function(a) a.Title & "/" & a.Cruise).ToList())
@@ -193,7 +185,7 @@ Public Class FilesTests
                    Assert.True(f.GetDataFromFile(d & "\Traffic_X.bgl", True, "", "", True))
                    Assert.True(Global.AIFP.Compiler.bFSX)
                    Assert.Equal(before.Concat(before).ToList(), PlanLines(f))
-                   Clean(f)
+                   Ui.ClearLists(f)
                End Sub)
     End Sub
 
@@ -216,7 +208,7 @@ Public Class FilesTests
                                                           New List(Of Global.AIFP.ACListItem), New List(Of Global.AIFP.FPListItem)))
                    Assert.False(ok)
                    Assert.Contains("Unexpected data found in file", seen)
-                   Clean(f)
+                   Ui.ClearLists(f)
                End Sub)
     End Sub
 
@@ -250,7 +242,7 @@ Public Class FilesTests
                    Assert.Equal(4, BitConverter.ToInt32(b, 172))    ' 3 airports and the dummy
                    Assert.Equal(5, BitConverter.ToInt32(b, 212 + 12)) ' FSX flight plans
                    Assert.False(f.bCompileRaw)
-                   Clean(f)
+                   Ui.ClearLists(f)
                End Sub)
     End Sub
 
@@ -271,7 +263,7 @@ Public Class FilesTests
                    Dim acs As New List(Of Global.AIFP.ACListItem)
                    Assert.True(Global.AIFP.Compiler.DecompileTrafficBGL(d & "\Traffic_r.bgl", New List(Of Global.AIFP.APListItem), acs, New List(Of Global.AIFP.FPListItem)))
                    Assert.Equal({450, 480}, acs.Select(Function(a) CInt(a.Cruise)).ToArray())
-                   Clean(f)
+                   Ui.ClearLists(f)
                End Sub)
     End Sub
 
@@ -297,7 +289,7 @@ Public Class FilesTests
                    Assert.Contains(seen, Function(s) s.StartsWith("Airports that are not stock FS9 airports:VHHH" & vbCrLf) AndAlso Not s.Contains("EGLL"))
                    Dim b() As Byte = File.ReadAllBytes(d.Replace("\", "/") & "/Traffic_h.bgl")
                    Assert.Equal(3, BitConverter.ToInt32(b, 212 + 12))  ' FS9 flight plans
-                   Clean(f)
+                   Ui.ClearLists(f)
                End Sub)
     End Sub
 
@@ -329,7 +321,7 @@ Public Class FilesTests
         OpenSet(f, d)
         Global.AIFP.Compiler.CompileTrafficFile(d & "\" & sFile, f.lbFP.Items.Cast(Of Global.AIFP.FPListItem)().ToList(), _
             f.lbAP.Items.Cast(Of Global.AIFP.APListItem)().ToList(), f.cbAC.Items.Cast(Of Global.AIFP.ACListItem)().ToList(), False)
-        Clean(f)
+        Ui.ClearLists(f)
         Return d & "\" & sFile
     End Function
 

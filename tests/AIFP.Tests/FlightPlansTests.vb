@@ -32,13 +32,9 @@ Public Class FlightPlansTests
         Return f
     End Function
 
-    ''' <summary>Leaves the shared main form with empty, unchanged lists.</summary>
+    ''' <summary>Leaves the shared main form with empty, unchanged lists, no FSX path and no report open.</summary>
     Private Shared Sub Clean(ByVal f As Global.AIFP.AIFP)
-        f.lbFP.Items.Clear()
-        f.lbAP.Items.Clear()
-        f.ClearList_AC()
-        f.ListChanged_FP(-1)
-        f.ListChanged_AC(-1)
+        Ui.ClearLists(f)
         f.sPath_FSX = ""
         f.bNoFSXcfg = False
         For Each r In Application.OpenForms.OfType(Of Report).ToList()

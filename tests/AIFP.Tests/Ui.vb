@@ -64,6 +64,15 @@ Friend Module Ui
         End Try
     End Sub
 
+    ''' <summary>Leaves the shared main form with empty, unchanged flight-plan, airport and aircraft lists.</summary>
+    Public Sub ClearLists(ByVal f As Global.AIFP.AIFP)
+        f.lbFP.Items.Clear()
+        f.lbAP.Items.Clear()
+        f.ClearList_AC()
+        f.ListChanged_FP(-1)
+        f.ListChanged_AC(-1)
+    End Sub
+
     ''' <summary>The program's main form, shown (and so loaded) on first use.</summary>
     Public Function MainForm() As Global.AIFP.AIFP
         Dim f As Global.AIFP.AIFP = Global.My.MyProject.Forms.AIFP
