@@ -713,10 +713,11 @@ Partial Public Class AIFP
         ' A cancelled file dialog wrote nothing, so it is no save.
         SaveToFile = Not bAbort AndAlso (bACOnly OrElse sFileNewPart <> "")
         If SaveToFile Then
-            ' A written file set leaves the lists unchanged, as a load does.
+            ' A written file set leaves the lists unchanged, as a load does: its aircraft file now
+            ' holds any aircraft list loaded since.
             If Not bACOnly Then
                 ListChanged_FP(-1)
-                If sFileACRootName <> "" Then ListChanged_AC(-1)
+                If sFileACRootName <> "" Then ListChanged_AC(-1) : bNewACList = False
             End If
             MessageBox_NonModal.MsgBox_NonModal("File-set saved", MsgBoxStyle.OkOnly, CONFIRM_MSG_DURATION, False)
         End If

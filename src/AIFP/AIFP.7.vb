@@ -163,7 +163,7 @@ Partial Public Class AIFP
         If (sPath <> "") Then
             ' Remembers the folder of the file just saved.
             ParseFilePath(sPath, sLastACDir, Nothing, Nothing)          ' get the path (but not the file spec)
-            SaveToFile(sPath, Nothing, Nothing, True)                   ' save current list to the file
+            If SaveToFile(sPath, Nothing, Nothing, True) Then ListChanged_AC(-1) ' save current list to the file
         End If
     End Sub
 

@@ -123,10 +123,13 @@ Public Class FilesTests
                    Dim f = Ui.MainForm()
                    Dim d As String = NewDir()
                    OpenSet(f, d)
+                   Ui.WithXdgOpen("true" & vbLf, Sub() f.cmnuAC_TextEditor.PerformClick())  ' a new aircraft list, unedited
                    f.ListChanged_FP(1)
                    f.ListChanged_AC(1)
                    f.bBackupFiles = True
                    Try
+                       f.mnuFile.ShowDropDown()
+                       f.mnuFile.HideDropDown()
                        f.mnuFile_Save.PerformClick()
                    Finally
                        f.bBackupFiles = False
@@ -139,6 +142,9 @@ Public Class FilesTests
                    Assert.StartsWith("AC#1,G-ABCD,50%,24Hr,IFR,08:00,09:10,350,F,100,LFPG", lines(1))
                    Assert.False(f.lblListChanged_FP.Visible)
                    Assert.False(f.lblACListChanged.Visible)
+                   f.mnuFile.ShowDropDown()
+                   f.mnuFile.HideDropDown()
+                   Assert.False(f.mnuFile_Save.Enabled)
                    Ui.ClearLists(f)
                End Sub)
     End Sub

@@ -85,8 +85,10 @@ Public Class MenusTests
                    Assert.Equal(2, f.cbAC.Items.Count)
                    Assert.Equal(2, f.GetRefNoByTitle_AC("Test Dash 8"))
                    f.sCurrentACFile = sFile
+                   f.ListChanged_AC(1)
                    Invoke(f, "mnuAC_SaveAs_Click", f.mnuAC_Save, EventArgs.Empty)
                    Assert.Contains("AC#2,300,""Test Dash 8""", File.ReadAllText(sFile))
+                   Assert.False(f.lblACListChanged.Visible)
                    f.ClearList_AC() : f.ListChanged_AC(-1)
                End Sub)
     End Sub
