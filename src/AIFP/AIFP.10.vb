@@ -113,9 +113,10 @@ Partial Public Class AIFP
                         End If
                         ' The destination just handled becomes the departure airport for the next
                         ' leg's local time.
-                        sDestICAO = leg.Dest_ICAO
-                        nUTCOffset_Std = leg.Dest_UTCOffset_Std
-                        nUTCOffset_Sum = leg.Dest_UTCOffset_Sum
+                        If sDestICAO <> "" Then
+                            nUTCOffset_Std = leg.Dest_UTCOffset_Std
+                            nUTCOffset_Sum = leg.Dest_UTCOffset_Sum
+                        End If
 
                     Next i
                 End If
@@ -148,7 +149,7 @@ Partial Public Class AIFP
                         ' Legs are compared by reference with IsNot, not by content, and from the
                         ' last leg backwards. j drops below zero only when all of fp's legs are
                         ' the same objects.
-                        If fpInList.Legs(j) IsNot fp.Legs(j) Then Exit For
+                        If j >= fpInList.Legs.Count OrElse fpInList.Legs(j) IsNot fp.Legs(j) Then Exit For
                     Next j
                     ' This is reached only when every leg matched by reference. If no list item
                     ' matches, the outer loop runs out and leaves i at -1, which is the not-found
