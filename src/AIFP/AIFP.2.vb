@@ -63,6 +63,7 @@ MissingFiles:
             & vbNewLine & vbTab & "Timezones.txt" _
             & vbNewLine & "are missing.  AI Flight Planner cannot run without them.")
         Me.Close()
+        Exit Sub
 FilesOK:
         ' create data files if they don't exist
         If Not My.Computer.FileSystem.DirectoryExists(Application.StartupPath & "\" & "Work") Then _
@@ -188,11 +189,12 @@ FilesOK:
                 SaveIniFile() ' save new version code
             Else
                 Me.Close()
+                Exit Sub
             End If
         End If
 
         '   fill AP and FP listboxes and define various parallel lists
-        If Not GetAirportList() Then Me.Close()
+        If Not GetAirportList() Then Me.Close() : Exit Sub
         MakeAPIndicesLists()
 
         '   Get timezone offsets
@@ -430,11 +432,12 @@ FilesOK:
     End Sub
 
     ''' <summary>
-    ''' Runs on every close, so the ini always reflects the last session's settings and folders.
+    ''' Runs on every close, so the ini always reflects the last session's settings and folders. A
+    ''' start that stopped before the end of Load leaves the ini as it was.
     ''' </summary>
     Private Sub Form_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         '   Save new variables and close any progress bars
-        SaveIniFile()
+        If Not bStartUp Then SaveIniFile()
         ProgressBar.CloseProgressBars()
     End Sub
 
@@ -589,6 +592,7 @@ FilesOK:
 
         '   Read form level variables and initialize local ones
         errmsg = ""
+        bSuccess = True
         sCurr = sPath   ' copy sPath to work variable
         sACPath = ""
         sAPPath = ""
@@ -706,7 +710,7 @@ FilesOK:
                         MsgBox("Flight plan file not found.")
                         sCurr = ""
                         sACPath = ""
-                        sCurr = ""
+                        sAPPath = ""
                     End If
                 End If
 
@@ -822,7 +826,7 @@ FilesOK:
                     listMissingACIdx, listMissingAPs, "")
             End If
             ' Any observation at all makes the result False, even when the files did load.
-            bSuccess = (errmsg = "")
+            bSuccess = bSuccess AndAlso (errmsg = "")
             ' Adding airports is offered only when an airport file or traffic file took part in
             ' this load.
             If listMissingAPs.Count > 0 AndAlso sAPPath & sTfcFile <> "" Then
