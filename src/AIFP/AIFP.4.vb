@@ -121,7 +121,7 @@ Partial Public Class AIFP
         bCurrentFPWeekRepeat = (fp.Repeat = 10080)
         bConsolidate = (bCurrentFPWeekRepeat AndAlso chkConsolidate.Checked)
         If Not ChkRepeat(True, fp.Repeat) Then
-            sMsg2 = vbCrLf & "- has an invalid repeat period (24Hr. assumed)"
+            sMsg2 &= vbCrLf & "- has an invalid repeat period (24Hr. assumed)"
         End If
 
         rbIFR.Checked = (fp.IFR > 0)
@@ -202,6 +202,7 @@ Partial Public Class AIFP
 
             'Set up for next leg
             sOrigICAO = destICAO
+            origHasOffset = lg.Dest_HasUTCOffset
             orig_offset_Std = lg.Dest_UTCOffset_Std
             orig_offset_Sum = lg.Dest_UTCOffset_Sum
 
@@ -588,7 +589,7 @@ Partial Public Class AIFP
             chkTNG.Checked = lg.TNG
 
             If chkLocalTime.Checked Then
-                dow = AdjustForTimeZone_DOW(lg.DepTime, False, lg.Dest_UTCOffset_Std, lg.Dest_UTCOffset_Sum, lg.DOW)
+                dow = AdjustForTimeZone_DOW(lg.DepTime, False, lg.Orig_UTCOffset_Std, lg.Orig_UTCOffset_Sum, lg.DOW)
             Else
                 dow = lg.DOW
             End If
@@ -943,6 +944,7 @@ Partial Public Class AIFP
                             If nDOW < 7 Then Exit Do
 
                             nStartLeg -= 1
+                            If nStartLeg < 0 Then nStartLeg = lbLegs.Items.Count - 1
                         Loop
 
                     End If
