@@ -406,7 +406,7 @@ Partial Public Class AIFP
         Dim sErr As String = ""
 
         ' Only the first failing check is reported. The message is appended to sMsg.
-        If ac.RefNo <= 0 Or ac.RefNo > 66535 Then
+        If ac.RefNo <= 0 Or ac.RefNo > 65535 Then
             sErr = "Aircraft reference numbers must be between 1 and 65535"
         ElseIf ac.Title = "" Then
             sErr = "Aircraft title missing"
@@ -455,7 +455,7 @@ Partial Public Class AIFP
         If nAC >= 0 Then
             If nAC = 0 Then
                 sMsgs &= vbNewLine & "Aircraft reference number missing or invalid"
-            ElseIf nAC > 66535 Then
+            ElseIf nAC > 65535 Then
                 sMsgs &= vbNewLine & "Aircraft reference numbers must be between 1 and 65535"
             Else
                 If Not listUsedACs Is Nothing Then Utilities.MakeUniqueList_Int(listUsedACs, nAC)
@@ -914,6 +914,7 @@ Partial Public Class AIFP
 
             If bNextLine_UTC Then
                 nRow += 1
+                nLine += 1
                 sComp = listUTCOffsets.Item(nRow)
                 bNextLine_UTC = False
             End If
@@ -1001,7 +1002,7 @@ Partial Public Class AIFP
 
         End While
 
-        If nRow >= listUTCOffsets.Count Then nRow = -1
+        If nRow >= listUTCOffsets.Count OrElse sStdTime = "" Then nRow = -1
         Return nRow
 
     End Function
