@@ -128,9 +128,9 @@ Partial Public Class AIFP
             Next i
 
         Else
-            ' (ICAO is terminated by a blank to ensure that any alphanumeric sort will place shorter ICAOs first - particularly
-            ' any beginning with a number).
-            listAirports_Temp.Insert(-i - 1, ap.ICAO & " ")
+            ' (ICAO is stored as is, matching the entries built in MakeAPIndicesLists and the search above,
+            ' so that a later search finds it).
+            listAirports_Temp.Insert(-i - 1, ap.ICAO)
             listAirport_Temp.Add(sAirport_Temp)
 
         End If
@@ -184,7 +184,7 @@ Partial Public Class AIFP
 
             For i As Integer = 0 To listAirports.Count - 1
 
-                If (listAirports.Item(i) = "") Or listAirports.Item(i).StartsWith(";") Or listAirports.Item(i).StartsWith("\\") Then Continue For
+                If (listAirports.Item(i) = "") Or listAirports.Item(i).StartsWith(";") Or listAirports.Item(i).StartsWith("//") Then Continue For
 
                 asAP = Split(listAirports.Item(i), ",")
 
