@@ -23,7 +23,7 @@ Module AircraftCfg
             Else
                 nIndex = sPath.LastIndexOf("\AppData\", StringComparison.InvariantCultureIgnoreCase)
                 If nIndex >= 0 Then
-                    sPath = (sPath & " ").Substring(0, nIndex + 18).Trim
+                    sPath = (sPath & " ").Substring(0, nIndex + 9).Trim
                 Else
                     nIndex = sPath.LastIndexOf("\APPLICATION DATA\", StringComparison.InvariantCultureIgnoreCase)
                     If nIndex >= 0 Then
@@ -82,6 +82,7 @@ Module AircraftCfg
                 Next
                 Return 0
             End If
+            Return -1
         Catch UAEx As UnauthorizedAccessException
             Return -1
         End Try
