@@ -55,8 +55,8 @@ Public Class AutoUpdate
                 MsgBox("The update control file appears to be corrupt.")
                 Exit Try
             End If
-            If (String.Compare(data(0), "1.6.00", StringComparison.InvariantCultureIgnoreCase) <= 0) Then Exit Try
-            If Not My.Computer.FileSystem.FileExists(data(1)) Then
+            If New Version(data(0)).CompareTo(New Version("1.6.00")) <= 0 Then Exit Try
+            If Not My.Computer.FileSystem.FileExists(Application.StartupPath & "\" & data(1)) Then
                 If MsgBox("AI Flight Planner Version " & data(0) & " is available.  Do you wish to download it?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     MessageBox_NonModal.MsgBox_NonModal("Downloading " & data(1), 0, -1, False)
                     AddHandler wc.DownloadFileCompleted, AddressOf DownloadComplete
