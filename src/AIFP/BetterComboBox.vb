@@ -69,7 +69,7 @@ Public Class BetterComboBox
                 End While
 
                 'Check if we have to show CB above or below
-                If nHeight > Screen.PrimaryScreen.WorkingArea.Height - PointToScreen(New Point(0, 0)).Y Then
+                If nHeight > Screen.PrimaryScreen.WorkingArea.Height - rCBRect.Bottom Then
                     'Above
                     nTop = rCBRect.Top - nHeight - 2
                 Else
