@@ -26,6 +26,10 @@ Public Class MessageBox_NonModal
         If nDelay = 0 Then nDelay = 10
 
         'open the form after a delay
+        If Not tmrMB Is Nothing Then
+            tmrMB.Stop()
+            tmrMB.Dispose()
+        End If
         tmrMB = New Timer
         AddHandler tmrMB.Tick, AddressOf OpenMsgBox_NonModal
         tmrMB.Interval = nDelay
@@ -70,8 +74,10 @@ Public Class MessageBox_NonModal
         frmMessageBox.Left = AIFP.Left + (AIFP.Size.Width - frmMessageBox.Size.Width) \ 2
 
         ' A close time of zero or less leaves the box open until CloseMsgBox or Abort.
+        tmrMessageBox.Stop()
         If nCloseAfter > 0 Then
             'start the close timer
+            RemoveHandler tmrMessageBox.Tick, AddressOf CloseMessageBox
             AddHandler tmrMessageBox.Tick, AddressOf CloseMessageBox
             tmrMessageBox.Interval = nCloseAfter
             tmrMessageBox.Start()
