@@ -37,6 +37,7 @@ Public Class Report
         ' call.
         tmrReport = New Timer
         AddHandler tmrReport.Tick, AddressOf OpenReport
+        tmrReport.Tag = New String() {sTitle_Bar, sTitle_Report, sReport}
         tmrReport.Interval = 10
         tmrReport.Start()
 
@@ -45,12 +46,14 @@ Public Class Report
     Private Shared Sub OpenReport(ByVal sender As Object, ByVal e As System.EventArgs)
 
         ' Stopped first so one call opens only one window.
-        tmrReport.Stop()
-        tmrReport.Dispose()
+        Dim tmr As Timer = DirectCast(sender, Timer)
+        Dim sData() As String = DirectCast(tmr.Tag, String())
+        tmr.Stop()
+        tmr.Dispose()
         frmReport = New Report
-        frmReport.Text = sTitle_Bar
-        frmReport.lblReport.Text = sTitle_Report
-        frmReport.tbReport.Text = sReport
+        frmReport.Text = sData(0)
+        frmReport.lblReport.Text = sData(1)
+        frmReport.tbReport.Text = sData(2)
         frmReport.Show()
 
     End Sub
