@@ -99,14 +99,16 @@ Public Class Subset
 #Region "Make, display, save, and read list"
 
     ''' <summary>
-    ''' Switching between the two radio buttons raises CheckedChanged on both, so this runs twice.
-    ''' Each run rebuilds the list from the main form, dropping any selections loaded from a file.
+    ''' Switching between the two radio buttons raises CheckedChanged on both; only the one now
+    ''' checked runs. Each run rebuilds the list from the main form, dropping any selections
+    ''' loaded from a file.
     ''' </summary>
     Private Sub ChooseACorAP(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBase.Click, rbAC.CheckedChanged, rbAP.CheckedChanged
 
         'When aircraft or airports radio button is selected or set,
         ' 1. create and display prelim lists, which are sorted by ref no. or location, respectively
         ' 2. enable other ctrls
+        If TypeOf sender Is RadioButton AndAlso Not CType(sender, RadioButton).Checked Then Return
         MakeBaseList()                              'create aircraft or airport lists from existing entries in AP/AC list
         DisplayList()
         EnableControls()
@@ -129,6 +131,7 @@ Public Class Subset
         Dim APListItem As APList_Sel
 
         ClearList()
+        bDisplayed = False
 
         If rbAC.Checked Then                                'if choosing which types of aircraft to include in subset
 
@@ -173,7 +176,6 @@ Public Class Subset
             If Not rbOrderBy_2.Checked Then rbOrderBy_1.Checked = True
 
         End If
-        bDisplayed = False
     End Sub 'MakeBaseList
 
     Private Sub DisplayList()
@@ -183,6 +185,7 @@ Public Class Subset
         Dim ACListItem As New ACList_Sel
         Dim APListItem As New APList_Sel
         If Not bDisplayed Then
+            bDisplayed = True
             lbSubset.Items.Clear()  'displays list
 
             'display list
@@ -243,7 +246,7 @@ Public Class Subset
                         Next
                     End If
                 End If
-            Else
+            ElseIf rbAP.Checked Then
                 ' order by country, region, city, and name
                 listAP.Sort(New Compare_Sel_Location)
                 ' Airports ordered by country are picked in a tree dialog instead of the list box.
@@ -394,8 +397,7 @@ Public Class Subset
                 MsgBox("Selected file does not appear to be a valid " & sListName & " selection list")
                 ClearList()
                 lbSubset.Items.Clear()
-                ' Unchecking raises CheckedChanged, so ChooseACorAP runs again with neither type
-                ' chosen, and EnableControls then disables the list buttons.
+                ' With neither type chosen, EnableControls below disables the list buttons.
                 rbAC.Checked = False
                 rbAP.Checked = False
             Else
@@ -419,12 +421,12 @@ Public Class Subset
 
     ''' <summary>
     ''' Tree callback that fills the slots named by the APLIST_ constants, so sReturn needs at least
-    ''' 11 entries. With bNext set, nIndex is advanced before reading; returns False once nIndex is
-    ''' at the last item.
+    ''' 11 entries. With bNext set, nIndex is advanced before reading; returns False when that would
+    ''' read past the last item.
     ''' </summary>
     Private Function GetAirportData(ByRef sReturn() As String, ByRef nIndex As Integer, ByRef bNext As Boolean) As Boolean
 
-        If nIndex < listAP.Count - 1 Then
+        If If(bNext, nIndex + 1, nIndex) < listAP.Count Then
             If bNext Then nIndex = nIndex + 1
             sReturn(0) = listAP(nIndex).Country
             sReturn(1) = listAP(nIndex).Region
