@@ -165,6 +165,7 @@ Public Class TimezoneEditor
         Else
             sTZStandard_Base = ""
             sTZSummer_Base = ""
+            nIndex_City = -1
             If MsgBox("No timezone data is available for this country/region.  Would you like to enter it now?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 ' With city set to "-", Apply stores a country/region-wide line such as
                 ' "CA|ON|-|-5|-4".
@@ -216,6 +217,7 @@ Public Class TimezoneEditor
                 AIFP.listUTCOffsets.Insert(nIndex_City, Join(sLine, "|"))
             Else
                 AIFP.listUTCOffsets.Add(Join(sLine, "|"))
+                nIndex_City = AIFP.listUTCOffsets.Count - 1
             End If
             bFileChanged = True         'Flag that the file will need to be updated.
         End If
@@ -234,10 +236,8 @@ Public Class TimezoneEditor
             bFileChanged = False
             MsgBox("Updated timezone data saved.")
             AIFP.lbAP.Update()
-
+            Me.Close()
         End If
-
-        Me.Close()
 
     End Sub
     Private Sub btnExit_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -248,7 +248,11 @@ Public Class TimezoneEditor
                         e.Cancel = True
                     Case MsgBoxResult.Yes
                         SaveFile(Nothing, Nothing)
-                        MessageBox_NonModal.MsgBox_NonModal("Updates saved to ""Timezone.dat"".", MessageBoxButtons.OK, 2000, False)
+                        If bFileChanged Then
+                            e.Cancel = True
+                        Else
+                            MessageBox_NonModal.MsgBox_NonModal("Updates saved to ""Timezone.dat"".", MessageBoxButtons.OK, 2000, False)
+                        End If
                 End Select
         End Select
     End Sub
