@@ -507,7 +507,7 @@ Public Class TreeView
     ''' <summary>
     ''' Nothing starts a fresh walk at the first root. The walk does not descend into checked nodes
     ''' (or into selected ones when there are no checkboxes) because their handler covers the whole
-    ''' subtree. Each step recurses once, so call depth grows with the number of nodes visited.
+    ''' subtree. Each step moves on to the next node in a loop.
     ''' </summary>
     Friend Sub GetCheckedNodes(ByRef tvn As TreeNode)
 
@@ -522,6 +522,7 @@ Public Class TreeView
             nIndex_AP = 0            ' Initialize nIndex_AP to start at the fist airport in aplist array
         End If
 
+        Do
         ' If node is a Parent that is selected or checked or has children that checked, ...
         ' -------------------------------------------------------------------------------
         If (tvn.Checked) OrElse ((tvn.IsSelected) AndAlso Me.bCheckboxes = False) Then
@@ -558,7 +559,9 @@ Public Class TreeView
             tvnNext = tvn.NextNode
         Loop
 
-        Me.GetCheckedNodes(tvnNext)
+        tvn = tvnNext
+        Application.DoEvents()
+        Loop
 
     End Sub
 #End Region
@@ -865,7 +868,7 @@ Public Class TreeView
 
         ' Avoid index out of range at top of array.
         ' -----------------------------------------------------------------------------
-        If nIndex >= AIFP.listAirportList.Count - 1 Then Return False
+        If If(bNext, nIndex + 1, nIndex) >= AIFP.listAirportList.Count Then Return False
 
         ' Convert data to string array
         ' -----------------------------------------------------------------
@@ -1025,6 +1028,7 @@ Public Class TreeView
                                         If (My.Computer.FileSystem.GetFileInfo(fileName).Attributes And objAttributeHiddenSystem_file) = 0 Then
                                             If pQualify_File IsNot Nothing Then
                                                 nQualifyLevel = Me.pQualify_File(fileName)
+                                                If nQualifyLevel > 0 Then tvnChild.Nodes.Add("")
                                             Else
                                                 nQualifyLevel = 1
                                                 tvnChild.Nodes.Add("")
@@ -1111,7 +1115,7 @@ Public Class TreeView
 
                                 ' If the node has no children left, then gray out parent node 
                                 ' --------------------------------------------------------------------------------------
-                                If tvn.FirstNode Is Nothing Then
+                                If tvn.Nodes.Count = 1 AndAlso tvn.FirstNode.Text = "" Then
                                     tvn.ForeColor = Color.Gray
                                     tvn.ImageKey = "empty"
                                     tvn.SelectedImageKey = "empty"
