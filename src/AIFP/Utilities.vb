@@ -932,7 +932,7 @@ Module Utilities
             sDay = nHours & "/"
         Else
             If nTimeMin < 0 Then
-                nTimeMin = nTimeMin + nRepeat
+                nTimeMin = nTimeMin + nDays
                 nHours -= 1
             End If
             ' The period offset is shown only when an adjustment was applied and it moved the time
