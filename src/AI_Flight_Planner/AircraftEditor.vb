@@ -79,7 +79,7 @@ Public Class AircraftEditor
                         ' On a miss IndexOf gives -1, leaving i0 one before the search start, so
                         ' the header check below fails and ends the loop.
                         i0 = sReferences.Substring(i0).IndexOf("[fltsim.", StringComparison.OrdinalIgnoreCase) + i0
-                        sTemp = sReferences.Substring(i0, 8).ToLower
+                        sTemp = (sReferences & "        ").Substring(Math.Max(i0, 0), 8).ToLower
                         If sTemp <> "[fltsim." Then
                             If iCnt = -1 Then
                                 MsgBox("The selected folder does not contain any AI aircraft.")
@@ -177,6 +177,7 @@ Public Class AircraftEditor
         Dim sReferences As String
         Dim sError As String = ""
         Dim sAircraftTitle As String
+        Dim fileEncoding As System.Text.Encoding
 
         If Not IsNumeric(tbCruise.Text) Then
             MsgBox("The value of ""Cruise Speed"" is invalid.")
@@ -219,7 +220,10 @@ Public Class AircraftEditor
             ' The file is written only when titles came from a file and a box has changed since it
             ' was read. Edits to AC#, including the increments made by Add All, also set the flag.
             If cbAircraft.Visible AndAlso sAircraftcfg <> "" AndAlso bCruiseSpeedChanged Then
-                sReferences = My.Computer.FileSystem.ReadAllText(sAircraftcfg)
+                Using sr As New System.IO.StreamReader(sAircraftcfg, System.Text.Encoding.Default, True)
+                    sReferences = sr.ReadToEnd()
+                    fileEncoding = sr.CurrentEncoding
+                End Using
                 ' The first cruise_speed after the header is taken, even if it lies past the next
                 ' section.
                 pos = sReferences.ToLower.IndexOf("[reference speeds]", StringComparison.OrdinalIgnoreCase)
@@ -234,7 +238,7 @@ Public Class AircraftEditor
                     sReferences = sReferences.Substring(0, pos) & "cruise_speed=" _
                                 & tbCruise.Text & sReferences.Substring(pos + iEnd)
                     bCruiseSpeedChanged = False
-                    My.Computer.FileSystem.WriteAllText(sAircraftcfg, sReferences, False, System.Text.Encoding.ASCII)
+                    My.Computer.FileSystem.WriteAllText(sAircraftcfg, sReferences, False, fileEncoding)
                 End If
             End If
             ' A changed AC# may be carried into flight plan references before the form closes.
