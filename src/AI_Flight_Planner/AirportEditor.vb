@@ -56,6 +56,7 @@ Public Class AirportEditor
     Private bDoAll As Boolean = False
     Private bIATAChanged As Boolean = False
     Private fThisIATAChanged As Boolean = False
+    Private bListSwitchReverting As Boolean = False
 
     Private Sub EditAirportList_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
@@ -116,7 +117,7 @@ Public Class AirportEditor
                 Dim sICAO = FlightPlanner.sAirportEditFirstDes
                 sICAO = FlightPlanner.sAirportEditFirstDes.Substring(0, CStr(FlightPlanner.sAirportEditFirstDes & ",").IndexOf(","))
                 tbICAO.Text = sICAO
-                If FlightPlanner.sAirportEditBulkPath <> "" AndAlso Not listBulkAPs.Contains(sICAO) Then
+                If FlightPlanner.sAirportEditBulkPath <> "" AndAlso Not listBulkAPs.Exists(Function(s) Split(s, ",")(0) = sICAO) Then
 
                     MsgBox("ICAO """ & sICAO & """ not found in the airport file.")
 
@@ -242,6 +243,7 @@ Public Class AirportEditor
         If sPath <> "" Then
 
             tbAPFile.Text = FlightPlanner.GetLastElement(sPath)
+            listBulkAPs.Clear()
             GetBulkUpdateFile(sPath, "")
             bFileChanged = False
             EnableButtons()
@@ -291,6 +293,7 @@ Public Class AirportEditor
                         ' Name, city, region, country, IATA and flags are kept, and only ICAO,
                         ' position and elevation come from the file.
                         If nPos <> -1 Then ParseAPStr(nPos)
+                        sName = tbName.Text.Trim : sCity = tbCity.Text.Trim : sRegion = tbRegion.Text.Trim : sCountry = tbCountry.Text.Trim : sNewIATA = If(nPos = -1, "", tbIATA.Text.Trim.ToUpper)
                         tbICAO.Text = sa(0) : sICAO = sa(0)
                         nLat = ValidateDDMMmmPos(sa(1), True)
                         nLon = ValidateDDMMmmPos(sa(2), False)
@@ -298,7 +301,7 @@ Public Class AirportEditor
                         ' text, and is divided by 3.28 to get metres. Example: "250 ft" gives
                         ' "76.22".
                         sElevM = Format(Val(sa(3).Substring(0, CStr(sa(3) & " ").IndexOf(" ")).Trim) / 3.28, "######.00")
-                        bError = (Not IsNumeric(sElevM))
+                        bError = bError OrElse (Not IsNumeric(sElevM))
                         If Not bDoAll Then Exit Do
                         ' The loop stops at the first entry that fails to save.
                         If Not UpdateAirportList(nPos) Then Exit Do
@@ -454,6 +457,7 @@ Public Class AirportEditor
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNew.Click
 
         ClearItems()
+        bNew = True
         EnableButtons()
         nBulkIndex = -1
 
@@ -836,7 +840,7 @@ Public Class AirportEditor
                 ' has one. This relies on listICAO_IATA being sorted by the default string
                 ' comparer.
                 nPos = -listICAO_IATA.BinarySearch(sICAO & ",") - 1
-                If listICAO_IATA(nPos).StartsWith(sICAO & ",") Then
+                If nPos < listICAO_IATA.Count AndAlso listICAO_IATA(nPos).StartsWith(sICAO & ",") Then
 
                     If sNewIATA <> "" Then
 
@@ -919,6 +923,7 @@ Public Class AirportEditor
             End If
             MsgBox("Updated airport lists saved.")
             FlightPlanner.bAirportListUpdated = True
+            bFileChanged = False
 
         Catch ex As Exception
 
@@ -936,7 +941,7 @@ Public Class AirportEditor
     Private Sub btnSaveAndExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
 
         SaveFile(rbCustom.Checked)
-        Me.Close()
+        If Not bFileChanged Then Me.Close()
 
     End Sub
 
@@ -1035,11 +1040,13 @@ Public Class AirportEditor
 
     Private Sub rbMaster_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbMaster.CheckedChanged, rbCustom.CheckedChanged
 
+        If bListSwitchReverting OrElse (Not CType(sender, RadioButton).Checked AndAlso (rbMaster.Checked Or rbCustom.Checked)) Then Exit Sub
         If bFileChanged Then
 
             Select Case MsgBox("Save changes already entered?", MsgBoxStyle.YesNoCancel)
 
                 Case MsgBoxResult.Cancel
+                    bListSwitchReverting = True
                     If rbMaster.Checked Then
 
                         rbCustom.Checked = True
@@ -1049,6 +1056,8 @@ Public Class AirportEditor
                         rbMaster.Checked = True
 
                     End If
+                    bListSwitchReverting = False
+                    Exit Sub
 
                 Case MsgBoxResult.Yes
                     ' CheckedChanged runs after the switch. So rbMaster.Checked being True means
