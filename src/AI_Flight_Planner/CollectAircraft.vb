@@ -120,13 +120,14 @@ Public Class CollectAircraft
 
         Do
             If fAllUsers = True Then
-                sPath = Application.CommonAppDataPath
+                sPath = Application.CommonAppDataPath.ToUpper
             Else
                 sPath = Application.LocalUserAppDataPath.ToUpper
                 nPos = sPath.IndexOf("\LOCAL SETTINGS")
                 ' 15 is the length of "\LOCAL SETTINGS". For example, "...\USER\LOCAL
                 ' SETTINGS\APPLICATION DATA\X" becomes "...\USER\APPLICATION DATA\X".
                 If nPos >= 0 Then sPath = sPath.Substring(0, nPos) & (sPath & "").Substring(nPos + 15).Trim
+                If nPos < 0 Then sPath = sPath.Replace("\APPDATA\LOCAL\", "\APPDATA\ROAMING\")
             End If
             nPos = sPath.LastIndexOf("\APPLICATION DATA\")
             If nPos >= 0 Then
@@ -452,7 +453,11 @@ Public Class CollectAircraft
         Dim sSubDir As String
         Dim coll As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
 
-        coll = My.Computer.FileSystem.GetDirectories(sDir, FileIO.SearchOption.SearchTopLevelOnly)
+        Try
+            coll = My.Computer.FileSystem.GetDirectories(sDir, FileIO.SearchOption.SearchTopLevelOnly)
+        Catch ex As System.UnauthorizedAccessException
+            Exit Sub
+        End Try
 
         sDir = sDir.ToUpper
         If coll.Count > 0 Then
@@ -571,16 +576,15 @@ ClimbTree:      list.Add(sDir)
         Dim sEntry As String
 
         SendACItem = False
-        ' BinarySearch returns the complement of the insertion index when there is no exact match,
-        ' and an exact match never occurs because every entry carries ",speed". Negating and
-        ' subtracting one gives the first entry not less than the title. For example, in
-        ' ["A320,450","B737,460"] a search for "B737" returns -2, so nPos = 1. This relies on
-        ' listAircraft being sorted (552) with the same default comparer.
-        nPos = -1 * listAircraft.BinarySearch(sTitle) - 1
+        ' Every entry carries ",speed", so the first entry that starts with the title and a comma
+        ' holds its speed. If none does, nPos is left at Count.
+        nPos = listAircraft.Count
+        For nIdx As Integer = 0 To listAircraft.Count - 1
+            If listAircraft.Item(nIdx).StartsWith(sTitle & ",", StringComparison.OrdinalIgnoreCase) Then nPos = nIdx : Exit For
+        Next
         If nPos < listAircraft.Count Then
             sEntry = listAircraft.Item(nPos)
-            ' The insertion point may be an unrelated title, or equal Count, so the prefix check
-            ' decides whether a speed was found.
+            ' The prefix check confirms that the entry holds this title's speed.
             If sEntry.StartsWith(sTitle & ",", StringComparison.OrdinalIgnoreCase) Then
                 nSpeed = Val(sEntry.Substring((sTitle & ",").Length))
                 SendACItem = Not (FlightPlanner.MakeListItem_AC(nRefNo, nSpeed, "", nAdd, Nothing) = -1)
