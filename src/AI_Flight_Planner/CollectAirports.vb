@@ -247,7 +247,7 @@ Public Class CollectAirports
                     Next
 
                     'Sort data
-                    listAirportData.Sort(New AI_Flight_Planner.CollectAirports.AsciiCompare)
+                    listAirportData.Sort()
 
 
                 Catch ex As Exception
@@ -278,6 +278,7 @@ Public Class CollectAirports
         If My.Computer.FileSystem.FileExists(Application.StartupPath & "\AirportList_Base.dat") Then
 
             file = My.Computer.FileSystem.OpenTextFileReader(Application.StartupPath & "\AirportList_Base.dat")
+            Try
             While Not file.EndOfStream
 
                 'Extract aplist/flags from base data
@@ -301,7 +302,9 @@ Public Class CollectAirports
 
                 End If
             End While
-            file.Close()
+            Finally
+                file.Close()
+            End Try
 
             ' Default comparer, the same one the BinarySearch in SaveAirports uses.
             listAirportData.Sort()
@@ -469,7 +472,7 @@ Public Class CollectAirports
                             Else
                                 'ignore stock fs9
                                 bNeedChildren = (sDir = tbFolder_FS9.Text.ToUpper & "\SCENERY")
-                                If bNeedChildren Then bNeedChildren = Not (FS9_SCENERY_FOLDERS.IndexOf(sub1) = 0)
+                                If bNeedChildren Then bNeedChildren = (FS9_SCENERY_FOLDERS.IndexOf(sub1) >= 0)
                             End If
                             'If folder does not have bgl folders, recursive call to search for BGL folders
                             'Clearly not very robust, but it handles the existing situations
@@ -496,7 +499,7 @@ Public Class CollectAirports
         Dim lFormatOffset As Integer, readByte(56) As Byte
         Dim readAirportSektion(100), readAirportNameSektion(25) As Byte
         Dim recBase(1000), recName(1000) As Byte
-        Dim fsAirport As System.IO.FileStream
+        Dim fsAirport As System.IO.FileStream = Nothing
         Dim offset As Integer
         Dim offset1 As Integer
         Dim iOffset As Integer
@@ -548,7 +551,7 @@ Public Class CollectAirports
                     'Look for Airport (3) or Airport Name (39) section
                     If (readAirportSektion(offset) = 3) Or (readAirportSektion(offset) = 39) Then
                         'Retrieve scenery string (liste 16 = stringpoiner position in section header )
-                        lFormatOffset = BitConverter.ToUInt32(readAirportSektion, 16)
+                        lFormatOffset = BitConverter.ToUInt32(readAirportSektion, offset + 16)
                         If lFormatOffset > UBound(readAirportNameSektion) Then ReDim readAirportNameSektion(lFormatOffset)
                         fsAirport.Position = BitConverter.ToUInt32(readAirportSektion, offset + 12)
                         fsAirport.Read(readAirportNameSektion, 0, lFormatOffset)
@@ -728,6 +731,8 @@ Public Class CollectAirports
         Catch ex As Exception
             MsgBox("Unable to extract airport data from """ & sPath & """." & vbCrLf & ex.Message)
             bError = True
+        Finally
+            If fsAirport IsNot Nothing Then fsAirport.Close()
         End Try
 
         Return Not (bError Or FlightPlanner.bAbort)
@@ -955,7 +960,7 @@ Public Class CollectAirports
                     'Slide to next base
                     Call GetNextBaseAirport(idex_FS9, listAirportData_FS9, sBase_FS9)
                     Call GetNextBaseAirport(idex_FSX, listAirportData_FSX, sBase_FSX)
-                ElseIf sBase_FSX(0) & "|" < sBase_FS9(0) & "|" Or (sBase_FS9(0) = "*" AndAlso sBase_FSX(0) <> "*") Then
+                ElseIf sBase_FSX(0) <> "*" AndAlso (String.Compare(sBase_FSX(0) & "|", sBase_FS9(0) & "|") < 0 Or sBase_FS9(0) = "*") Then
                     Call GetBaseData(sBase_FSX, airport)
                     airport(APLIST_FLAG_9) = ""
                     airport(APLIST_FLAG_X) = sBase_FSX(8)
@@ -963,6 +968,7 @@ Public Class CollectAirports
                     Call GetNextBaseAirport(idex_FSX, listAirportData_FSX, sBase_FSX)
                 ElseIf sBase_FS9(0) <> "*" Then
                     Call GetBaseData(sBase_FS9, airport)
+                    airport(APLIST_FLAG_9) = sBase_FS9(8)
                     airport(APLIST_FLAG_X) = ""
                     'Slide to next base
                     Call GetNextBaseAirport(idex_FS9, listAirportData_FS9, sBase_FS9)
