@@ -170,6 +170,8 @@ Public Class CompileDialog
             MsgBox("Please select Flight Simulator version (FS9/FSX)")
             Exit Sub
         End If
+        Dim sTypedDir As String = System.IO.Path.GetDirectoryName(tbFile.Text)
+        If sTypedDir <> "" Then sCompileDir = sTypedDir
         Dim blnOK As Boolean = Compile(tbFile.Text, rbFSX.Checked, chkSuffix.Checked)
         Me.Close()
     End Sub
@@ -183,7 +185,11 @@ Public Class CompileDialog
     End Sub
 
     Private Sub tbFile_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbFile.LostFocus
-        If tbFile.Text <> "" Then CheckTrafficFileName(tbFile.Text)
+        If tbFile.Text <> "" Then
+            Dim sDir As String = System.IO.Path.GetDirectoryName(tbFile.Text)
+            Dim sName As String = CheckTrafficFileName(System.IO.Path.GetFileName(tbFile.Text))
+            If sName <> "" Then tbFile.Text = System.IO.Path.Combine(sDir, sName)
+        End If
     End Sub
 
 End Class
