@@ -211,7 +211,7 @@ Module Compiler
 
                 Next
 
-                bError = False
+                bError = (sMsg <> "")
                 If bCompiledAIFP_Normal Then
                     For nDecompilersForm = 0 To listAC.Count - 1
                         listAC(nDecompilersForm).Cruise += listAC(nDecompilersForm).Cruise
@@ -277,7 +277,7 @@ Module Compiler
 
                     .Latitude = System.BitConverter.ToInt32(data, iIndex + AP_LAT) * KLAT
                     .Longitude = System.BitConverter.ToInt32(data, iIndex + AP_LON) * KLON
-                    .Elevation = System.BitConverter.ToInt32(data, iIndex + AP_ELEV)
+                    .Elevation = System.BitConverter.ToInt16(data, iIndex + AP_ELEV)
                     .PositionKnown = True
 
                     .Valid = True
@@ -1315,7 +1315,7 @@ ByRef listAC As List(Of ACListItem), _
         nAP.ICAO = sICAO
         i = listAP.BinarySearch(nAP, New Compare_ICAO)
 
-        If i <> -1 Then
+        If i >= 0 Then
             nLat = listAP(i).Latitude
             nLon = listAP(i).Longitude
             Return True
