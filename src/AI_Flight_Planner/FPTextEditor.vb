@@ -102,6 +102,10 @@ Public Class FPTextEditor
             Dim spos As Integer
 
             SplitStr = Split(sFP, ",")
+            If SplitStr.Length < FPBASE_SIZE OrElse (SplitStr.Length - FPLEG_START) Mod FPLEG_SIZE <> 0 Then
+                tbEdit.Text = sFP
+                Exit Sub
+            End If
             tbEdit.Text = SplitStr(0) & "," & SplitStr(1) & "," & SplitStr(2) & "," & SplitStr(3) & "," & SplitStr(4)
             For spos = 5 To SplitStr.GetUpperBound(0) Step 6
                 tbEdit.Text = tbEdit.Text & "," & vbCrLf & vbTab & SplitStr(spos + 0) & "," & SplitStr(spos + 1) & "," & SplitStr(spos + 2) & "," & SplitStr(spos + 3) & "," & SplitStr(spos + 4) & "," & FlightPlanner.GetAirportDesByICAO(SplitStr(spos + 5), False)
