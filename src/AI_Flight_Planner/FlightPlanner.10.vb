@@ -734,7 +734,7 @@ Partial Public Class FlightPlanner
             If nUBound >= 3 Then
                 For i = 3 To nUBound
                     ' Rejoin title
-                    acline(2) = acline(2) & acline(i)
+                    acline(2) = acline(2) & "," & acline(i)
                 Next
             End If
             ac.Title = acline(2).Trim
