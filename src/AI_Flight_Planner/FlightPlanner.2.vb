@@ -27,6 +27,7 @@ Partial Class FlightPlanner
     Friend WithEvents ToolStripSeparator18 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuAircraft_FindACInTraffic As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuFile_SuppressWarnings As System.Windows.Forms.ToolStripMenuItem
+    Private bUpgradeCancelled As Boolean
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim sIniVal As String
@@ -35,7 +36,7 @@ Partial Class FlightPlanner
         Dim i As Integer
         Dim iLine As Integer
         Dim sReader As StreamReader = Nothing
-        Dim g As Graphics
+        Dim g As Graphics = Nothing
         Dim width As Integer
 
         Dim sFindFPList() As String = {"AC#", "Tail/Reg #", "Activity level", "Repeat period", "FP Type", "Dep. Time", "Arr. Time", "Altitude", "ATC Callsign", "Flight #", "Destination"}
@@ -70,10 +71,12 @@ Partial Class FlightPlanner
                 End If
                 iLine += 1
             End While
-            g.Dispose()
         Catch ex As Exception
             MsgBox("Unable to read file ""TimeZones.txt"".  Error occured at line " & iLine & "." & vbCrLf & ex.Message)
         Finally
+            If Not g Is Nothing Then
+                g.Dispose()
+            End If
             If Not sReader Is Nothing Then
                 sReader.Close()
             End If
@@ -162,12 +165,14 @@ Partial Class FlightPlanner
         If Not GetAirportList(bUseMasterAirportList) Then
             If bUseMasterAirportList Then
                 Me.Close()
+                Exit Sub
             Else
                 'Customized airport list missing; Revert to using the master
                 bUseMasterAirportList = True
                 ' If the fallback to the master list fails as well, the form is closed.
                 If Not GetAirportList(bUseMasterAirportList) Then
                     Me.Close()
+                    Exit Sub
                 End If
             End If
         End If
@@ -187,6 +192,7 @@ Partial Class FlightPlanner
             Else
                 ' Cancel closes the form and End stops the program at once, so the rest of this
                 ' load never runs with an outdated list.
+                bUpgradeCancelled = True
                 Me.Close()
                 End
             End If
@@ -238,6 +244,9 @@ Partial Class FlightPlanner
     Private Sub Form_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim sCurrentTimeZone As String
 
+        If bUpgradeCancelled Then
+            Return
+        End If
         'Session variables
         If cbTimeZone.SelectedIndex <> -1 Then
             ' The text saved here is what FindString matches on the next start.
