@@ -81,6 +81,7 @@ Partial Public Class FlightPlanner
   Public Sub NewProgressBar_1(ByVal nSize As Long, ByVal sMessage As String, ByVal sOwner As String)
     ' The form is not created here but on the first timer tick after the interval. The tick
     ' handler stops the timer, so it fires only once per call.
+    RemoveHandler tmrPB_1.Tick, AddressOf CreateProgressBar_1
     AddHandler tmrPB_1.Tick, AddressOf CreateProgressBar_1
     nPBSize_1 = nSize
     nPBPosition_1 = 0
@@ -227,9 +228,9 @@ Partial Public Class FlightPlanner
       sFileNameAddOn = UniquePartOfFilename(sFPPath, "Flightplans", True)
       If sFileNameAddOn <> "" Then
         sACPath = sFolderPath + "\" + "Aircraft" + sFileNameAddOn
-        GetAircraftFile(sACPath, listAC, True)
+        If Not GetAircraftFile(sACPath, listAC, True) Then Return False
         sAPPath = sFolderPath + "\" + "Airports" + sFileNameAddOn
-        GetAirportFile(sAPPath, listAP, True)
+        If Not GetAirportFile(sAPPath, listAP, True) Then Return False
       End If
       nLine = 0
       If My.Computer.FileSystem.FileExists(sFPPath) Then
@@ -285,12 +286,13 @@ Partial Public Class FlightPlanner
         End Try
       Else
         MsgBox("Flight plan file not found.")
+        bRepAvailable = False
       End If
       ' Companion aircraft and airports are passed along with the plans so that they are loaded
       ' before the plans are validated.
       If bRepAvailable Then LoadLists(listFP, listAP, listAC, bAppend, True, sFPPath, True)
       If bDayUnknown Then
-        If bDayCodingIsFSX Then
+        If bRepeatFound Then
           MsgBox("The day-encoding scheme in this file is not known.  AI Flight Planner assumes it is 0=Sunday, 1=Monday ... 6=Saturday.  If this is not the case, please adjust day-encoding using the Flight Plans / Adjust Day-Encoding menu item.")
         End If
         If bLastSaved Then FSXDaysHeader(Application.StartupPath + "\Work\FlightPlans_Last.txt", False)
@@ -315,7 +317,7 @@ Partial Public Class FlightPlanner
           Call NewProgressBar_1(My.Computer.FileSystem.GetFileInfo(sAPPath).Length, _
                                 "Loading airport file", "AP file load")
           drAP = My.Computer.FileSystem.OpenTextFileReader(sAPPath, System.Text.Encoding.ASCII)
-          nLine = 0
+          nLine = 1
           sMsgError = ""
           While drAP.EndOfStream = False
             sAPFlag = ""
@@ -460,7 +462,11 @@ Partial Public Class FlightPlanner
     Dim APListItem_Existing As APListItem
     For Each APitem As APListItem In listAP
       Application.DoEvents()
-      If bAbort Then Exit Sub
+      If bAbort Then
+        Call CloseProgressBar_1("Airports")
+        lbAP.EndUpdate()
+        Exit Sub
+      End If
       Call IncProgressBar_1(1)
       APListItem_Existing = GetListItemByICAO_AP(APitem.ICAO)
       ' An airport already in the list is kept unless its position is unknown. Within one file,
@@ -488,7 +494,7 @@ Partial Public Class FlightPlanner
     ' Aircraft and airports must be loaded before the plan loop, because validation and the
     ' UTC-offset and IATA lookups read those lists.
     If Not listAC Is Nothing Then
-      LoadACList(listAC, bAppend, bShowMsgs, bSaveLast)
+      LoadACList(listAC, bAppend, bSaveLast, bShowMsgs)
       Application.DoEvents()
     End If
     If Not listAP Is Nothing Then
@@ -514,7 +520,13 @@ Partial Public Class FlightPlanner
     Dim sMsg As String = ""
     For Each fpitem As FPListItem In listFP
       Application.DoEvents()
-      If bAbort Then Exit Sub
+      If bAbort Then
+        Call CloseProgressBar_1("Validate")
+        lbAP.Sorted = True
+        lbAP.EndUpdate()
+        lbFP.EndUpdate()
+        Exit Sub
+      End If
       Call IncProgressBar_1(1)
       sError = ""
       ValidateFP(fpitem, sError, "", sList_AC_Mismatch, sList_AP_Missing, Nothing, True)
