@@ -338,7 +338,7 @@ Partial Public Class FlightPlanner
         ListChanged_FP(1) 'So don't update Last_FP yet
         sCurrentFPFile = ""
 
-        If listACPreserve.Count > 0 Then
+        If bDeleteAC AndAlso listACPreserve.Count > 0 Then
             UpdateProgressBar_1(-1, "Deleting unused aircraft")
             DeleteListItemByList_AC(listACPreserve, True)
             sCurrentACFile = ""
@@ -592,7 +592,7 @@ Partial Public Class FlightPlanner
         Catch ex As Exception
             MsgBox("Could not complete writing of flight plan file." & vbCrLf & _
                    ex.Message)
-            If sCompile <> "" Then
+            If sCompile = "" Then
                 If My.Computer.FileSystem.FileExists(sApPathBak) Then
                     My.Computer.FileSystem.CopyFile(sApPathBak, sFPPath, True)
                 End If
@@ -651,9 +651,10 @@ Partial Public Class FlightPlanner
 
             End If
 
-            Call SaveAirportFile(sApPath, _
+            If Not SaveAirportFile(sApPath, _
                                  listAP, listAP1, _
-                                 Not (sCompile = "" OrElse bCompileRaw = True))
+                                 Not (sCompile = "" OrElse bCompileRaw = True)) AndAlso _
+               sApPath <> "" Then bSaveOK = False
 
             CloseProgressBar_1("FP file save")
 
