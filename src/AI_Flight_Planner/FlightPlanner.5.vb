@@ -28,6 +28,7 @@ Partial Public Class FlightPlanner
         Dim sBakPath As String
         Dim sPath As String = ""
         Dim bUnusedOK As Boolean
+        Dim bBakMade As Boolean
 
         bOK = True
         If cbAC.Items.Count > 0 Then
@@ -81,9 +82,8 @@ Partial Public Class FlightPlanner
                             bUnusedOK = True
                             For nIdx = 0 To cbAC.Items.Count - 1
                                 nRefNo = DirectCast(cbAC.Items(nIdx), ACListItem).RefNo
-                                ' BinarySearch needs listACRefNo sorted ascending; otherwise the
-                                ' found and not-found results are meaningless.
-                                nIdx2 = listACRefNo.BinarySearch(nRefNo)
+                                ' An aircraft whose number is not in listACRefNo is unused.
+                                nIdx2 = listACRefNo.IndexOf(nRefNo)
                                 If nIdx2 < 0 Then
                                     ' The question is asked once. Yes stores every later unused
                                     ' aircraft without asking again; No stops adding unused
@@ -95,10 +95,8 @@ Partial Public Class FlightPlanner
                                             bUnusedOK = False
                                         End If
                                     End If
-                                    ' A negative BinarySearch result is the bitwise complement of
-                                    ' the insertion point, so -nIdx2 - 1 recovers it. For example,
-                                    ' -3 gives position 2.
-                                    nSaveOrder.Insert(-nIdx2 - 1, nIdx)
+                                    ' Unused aircraft are stored after the required ones.
+                                    nSaveOrder.Add(nIdx)
                                 End If
                             Next
                         End If
@@ -131,7 +129,10 @@ Partial Public Class FlightPlanner
                     If listAC Is Nothing Then
                         ' The backup is made only for a real save and overwrites any earlier .bak
                         ' copy.
-                        If FileIO.FileSystem.FileExists(sACPath) AndAlso sCompile = "" Then FileIO.FileSystem.CopyFile(sACPath, sBakPath, True)
+                        If FileIO.FileSystem.FileExists(sACPath) AndAlso sCompile = "" Then
+                            FileIO.FileSystem.CopyFile(sACPath, sBakPath, True)
+                            bBakMade = True
+                        End If
                         ' ASCII encoding turns any non-ASCII character into "?".
                         sw = FileIO.FileSystem.OpenTextFileWriter(sACPath, False, System.Text.Encoding.ASCII)
                     End If
@@ -159,7 +160,17 @@ Partial Public Class FlightPlanner
                 If sCompile = "" Then lblACListChanged.Visible = False
             Catch exIO As System.Exception
                 MsgBox("Could not write aircraft file.  Please rename backup (.bak) file" & vbCrLf & exIO.Message)
-                If FileIO.FileSystem.FileExists(sBakPath) Then FileIO.FileSystem.RenameFile(sBakPath, sPath)
+                If sw IsNot Nothing Then
+                    sw.Close()
+                    sw.Dispose()
+                    sw = Nothing
+                End If
+                If bBakMade Then
+                    Try
+                        FileIO.FileSystem.CopyFile(sBakPath, sACPath, True)
+                    Catch
+                    End Try
+                End If
                 bOK = False
             Finally
                 CloseProgressBar_1("AC file save")
@@ -333,7 +344,7 @@ Partial Public Class FlightPlanner
             bCurrentFPWeekRepeat = fpItem.Repeat = 10080
             bConsolidate = bCurrentFPWeekRepeat AndAlso chkConsolidate.Checked
             If ChkRepeat(True, fpItem.Repeat) = False Then
-                sErr = vbCrLf & "- has an invalid repeat period (24Hr. assumed)"
+                sErr = sErr & vbCrLf & "- has an invalid repeat period (24Hr. assumed)"
             End If
 
             rbIFR.Checked = (fpItem.IFR > 0)
@@ -413,6 +424,7 @@ Partial Public Class FlightPlanner
 
                 ' Each leg's origin and offsets are the previous leg's destination values.
                 orig = dest
+                bOLDTOff_Has = ldata.Dest_HasUTCOffset
                 nOLDTOff_Std = ldata.Dest_UTCOffset_Std
                 nOLDTOff_Sum = ldata.Dest_UTCOffset_Sum
             Next
@@ -650,7 +662,7 @@ jumpNext:
                     nIdx = -2
                 End If
             End If
-            If strErr = "" Then nIdx = PutItemIntoList_FP(fp, nIdx)
+            If strErr = "" Then nIdx = PutItemIntoList_FP(fp, nIdx) Else MsgBox(strErr)
             If nIdx <> -1 Then
                 ListChanged_LG(-1)
                 ' Clearing the selection first makes SelectedIndexChanged fire even when nIdx is
