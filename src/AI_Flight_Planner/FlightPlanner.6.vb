@@ -553,9 +553,9 @@ NextLeg:
         nTime = NTol(0) * 60 + NTol(1)
         If nDayPrefix >= 0 Then
             nTime += ONEDAY * nDayPrefix
-        ElseIf "+-".IndexOf(sTime(i - 2)) >= 0 Then
+        ElseIf "+-".IndexOf(sTime(sTime.Length - 2)) >= 0 Then
             If nRepeat = ONEWEEK Then nRepeat = ONEDAY
-            nTime += Val(sTime(i - 1)) * nRepeat
+            nTime += Val(sTime.Substring(sTime.Length - 2)) * nRepeat
         End If
         Return nTime
     End Function
@@ -626,7 +626,7 @@ NextLeg:
             ' moved up one unit and the day count down one. Example: time 20, nAdjust -60, repeat
             ' 120 gives "01:20-1".
             If nTimeMin < 0 Then
-                nTimeMin += nRepeat : nDay -= 1
+                nTimeMin += n : nDay -= 1
             End If
             ' A "+n" or "-n" suffix only appears when an adjustment was applied and it crossed a
             ' unit boundary.
