@@ -308,6 +308,7 @@ Partial Public Class FlightPlanner
         frmFPTextEditor.myCaller = Me
         frmFPTextEditor.ShowDialog()
         ' A new editor is created on each call.
+        frmFPTextEditor.Dispose()
         frmFPTextEditor = Nothing
 
     End Sub
@@ -589,7 +590,7 @@ Partial Public Class FlightPlanner
                 PutItemIntoList_FP(fp, i)
             End If
             Application.DoEvents()
-            If bAbort Then Exit Sub
+            If bAbort Then Exit For
             IncProgressBar_1(1)
             nList += 1
         Next
