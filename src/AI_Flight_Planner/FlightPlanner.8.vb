@@ -93,9 +93,9 @@ Partial Public Class FlightPlanner
 
         ' After an Append, Save stays disabled (see the Save menu's Enabled rule), so the merged
         ' list is written only through Save As.
-        bDisableACSave = (sender Is mnuAircraft_Append)
         sFileName = GetFileToOpen(sLastACDir, True, "Aircraft")
         If sFileName <> "" Then
+            bDisableACSave = (sender Is mnuAircraft_Append)
             GetAircraftFile(sFileName, clACList, True)
             LoadACList(clACList, sender Is mnuAircraft_Append, True, True)
             bACCompanion = False
@@ -803,7 +803,7 @@ Partial Public Class FlightPlanner
 
     Private Sub lbFP_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
-        Dim clTip As New ToolTip
+        Static clTip As New ToolTip
         Dim clHitPoint As New Point(e.X, e.Y)
         Dim iIndex As Integer
 
