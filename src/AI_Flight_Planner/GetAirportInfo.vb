@@ -79,6 +79,8 @@ NextOne:
 
         If e.Node.FirstNode.Text = "" Then
             e.Node.FirstNode.Remove()
+        Else
+            Exit Sub
         End If
 
         ' False builds child nodes; SaveCheckedPath sets True to write matching lines instead.
@@ -228,7 +230,7 @@ NextOne:
                     charIndex1 = sCurrent.IndexOf("(")
                     charIndex2 = sCurrent.IndexOf(")")
                     If charIndex2 > charIndex1 AndAlso charIndex1 >= 0 Then
-                        aSelected(APLIST_ICAO) = sCurrent.Substring(0, charIndex1 - 2)
+                        aSelected(APLIST_ICAO) = Split(sCurrent.Substring(0, charIndex1 - 1), "/")(0)
                         sCurrent = sCurrent.Substring(charIndex1 + 1, charIndex2 - charIndex1 - 1)
                         nLevel = APLIST_NAME
                     End If
@@ -332,7 +334,8 @@ NextOne:
                 End If
 
                 ' Go down the list of airports
-                If nIndex >= FlightPlanner.listAirportList.Count Then
+                If nIndex + 1 >= FlightPlanner.listAirportList.Count Then
+                    aplist(APLIST_ICAO) = ""
                     Exit Do
                 End If
 
