@@ -129,6 +129,7 @@ Public Class TimezoneEditor
         Else
             sTZStandard_Base = ""
             sTZSummer_Base = ""
+            nIndex_City = -1
             If MsgBox("No timezone data is available for this country/region.  " _
                 + "Would you like to enter it now?", MsgBoxStyle.YesNo) = vbYes Then
                 ' With "-" as the city, the entry typed next is stored as the region-wide line.
@@ -152,7 +153,7 @@ Public Class TimezoneEditor
         If tbStandard.Text = sTZStandard_Base _
             AndAlso tbSummer.Text = sTZSummer_Base Then
 
-            If sOldCity = lblCity.Text Then
+            If nIndex_City >= 0 AndAlso sOldCity = lblCity.Text Then
                 ' Delete
                 FlightPlanner.listUTCOffsets.RemoveAt(nIndex_City)
                 bFileChanged = True
@@ -177,7 +178,7 @@ Public Class TimezoneEditor
             sArr(TZ_SUMMER) = tbSummer.Text
             ' Inserting at nIndex_City puts the new city line just before the line the lookup
             ' found for a different city. When no line was found, it goes at the end.
-            If sOldCity = lblCity.Text Then
+            If nIndex_City >= 0 AndAlso sOldCity = lblCity.Text Then
                 ' Change
                 FlightPlanner.listUTCOffsets(nIndex_City) = _
                     Join(sArr, "|")
