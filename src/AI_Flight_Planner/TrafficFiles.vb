@@ -157,8 +157,8 @@ Public Class TrafficFiles
         Next
 
         For Each sPath In My.Computer.FileSystem.GetFiles(sDir, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.bgl")
-            ' Here the flag depends on bValidateFiles alone.
-            If Compiler.IsTrafficFile(sPath, Not FlightPlanner.bValidateFiles) Then
+            ' Here the flag uses the same test as the tree display.
+            If Compiler.IsTrafficFile(sPath, Not (FlightPlanner.bValidateFiles Or FlightPlanner.bFindACInTrafficFiles)) Then
                 'Only FS9 traffic files
                 listTrafficFiles.Add(sPath)
             End If
@@ -179,7 +179,7 @@ Public Class TrafficFiles
         ' A node with no child nodes is taken to be a file.
         If (tvn.FirstNode Is Nothing) Then
             'It is not a folder
-            If Compiler.IsTrafficFile(FlightPlanner.TreeView_GetPath(tvn), Not FlightPlanner.bValidateFiles) Then
+            If Compiler.IsTrafficFile(FlightPlanner.TreeView_GetPath(tvn), Not (FlightPlanner.bValidateFiles Or FlightPlanner.bFindACInTrafficFiles)) Then
                 listTrafficFiles.Add(FlightPlanner.TreeView_GetPath(tvn))
             End If
             Return True
@@ -242,6 +242,10 @@ Public Class TrafficFiles
         ' SaveCheckedPath is called for each checked node. False means the user chose Cancel at a
         ' drive root.
         If Not FlightPlanner.TreeView_GetCheckedNodes(TreeView1.Nodes(0), AddressOf SaveCheckedPath) Then
+            If Not FlightPlanner.bUseMasterAirportList Then
+                FlightPlanner.GetAirportList(False)
+                FlightPlanner.MakeAPIndicesLists()
+            End If
             Exit Sub
             '"Cancel" was selected
         End If
