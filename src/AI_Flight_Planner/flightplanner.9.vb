@@ -79,7 +79,7 @@ Partial Public Class FlightPlanner
 
         Me.lblETA.Enabled = (Me.tbETA.Text <> "")
 
-        If nRepeat > 0 AndAlso Val(Me.tbDuration.Text) >= nRepeat / 2 Then
+        If nRepeat > 0 AndAlso ddeResult.Duration >= nRepeat / 2 Then
             MsgBox("The duration of this flight exceeds half the selected repeat period. A return flight is not possible within the selected period.")
         End If
 
@@ -174,7 +174,7 @@ Partial Public Class FlightPlanner
         Dim ap As APListItem = GetListItemByICAO_AP(sAP)
 
         ' When the position is unknown, nLat and nLon are left as the caller passed them.
-        If ap.PositionKnown Then
+        If ap IsNot Nothing AndAlso ap.PositionKnown Then
             nLat = ap.Latitude
             nLon = ap.Longitude
             Return True
@@ -875,7 +875,7 @@ Partial Public Class FlightPlanner
         Dim nIndx As Integer
 
         ' A line identical to one already in the list is not added again.
-        nIndx = Me.listAirportList.BinarySearch(sAP)
+        nIndx = Me.listAirportList.BinarySearch(sAP, New AsciiCompare)
         If nIndx < 0 Then
             nIndx = -nIndx - 1
             If nIndx < Me.listAirportList.Count Then
@@ -930,7 +930,9 @@ Partial Public Class FlightPlanner
 
         sFN = Application.StartupPath & "\AirportList-Updates"
 
-        My.Computer.FileSystem.CopyFile(sFN & ".dat", sFN & ".bak", True)
+        If My.Computer.FileSystem.FileExists(sFN & ".dat") Then
+            My.Computer.FileSystem.CopyFile(sFN & ".dat", sFN & ".bak", True)
+        End If
         srOut = My.Computer.FileSystem.OpenTextFileWriter(sFN & ".dat", False, System.Text.Encoding.ASCII)
 
         For nIndex As Integer = 0 To listUpdates.Count - 1
@@ -1043,14 +1045,16 @@ Partial Public Class FlightPlanner
             nTokenCount = sCoords.GetUpperBound(0)
             ' A line is ICAO, latitude, longitude, elevation. Latitude and longitude use the form
             ' DDMMmmToRadians reads, and elevation is divided by 3.28.
-            If nTokenCount < 4 Then
+            If nTokenCount < 3 Then
+                sTemp = "Too few data fields"
+            ElseIf nTokenCount < 4 Then
                 ap.ICAO = sCoords(0)
                 ap.Latitude = DDMMmmToRadians(sCoords(1))
                 ap.Longitude = DDMMmmToRadians(sCoords(2))
                 ap.Elevation = Val(sCoords(3)) / 3.28
                 ap.PositionKnown = True
             Else
-                sMsg = "Too many data fields"
+                sTemp = "Too many data fields"
             End If
         End If
 
