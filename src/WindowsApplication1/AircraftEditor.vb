@@ -83,6 +83,7 @@ Public Class AircraftEditor
                         offset = InStr(Mid(strACConfig, ptr), "title")
                         If offset = 0 Then
                             MsgBox("[fltsim." & CStr(n) & "] in the aircraft.cfg file of the selected folder does not specify an AI aircraft.")
+                            Exit Do
                         Else
                             ' Moves ptr to the absolute position of the "=" after "title". For
                             ' example, with the section at 10 and "title" at offset 5 (position
@@ -95,7 +96,7 @@ Public Class AircraftEditor
                             If Mid(strACConfig, 1, 1) = """" Then
                                 strACConfig = Trim(Mid(strACConfig, 2))
                             End If
-                            ptr = InStr(strACConfig, vbCrLf)
+                            ptr = InStr(Replace(strACConfig, vbCr, vbLf) & vbLf, vbLf)
                             offset = InStr(strACConfig, """")
                             ' The title ends at the closing quote or at the line end, whichever
                             ' comes first. Without a quote, it ends at the line end.
@@ -162,7 +163,12 @@ Public Class AircraftEditor
             If cbAircraft.Visible And (strAircraftcfg <> "") And fCruiseSpeedChanged Then
                 Dim strACConfig As String
 
-                strACConfig = My.Computer.FileSystem.ReadAllText(strAircraftcfg)
+                Try
+                Dim enc As Encoding
+                Using sr As New StreamReader(strAircraftcfg, Encoding.Default, True)
+                    strACConfig = sr.ReadToEnd()
+                    enc = sr.CurrentEncoding
+                End Using
                 ptr = InStrRev(LCase(strACConfig), "cruise_speed")
                 If ptr Then
                     ' 12 is the length of "cruise_speed". Everything from here to the line end
@@ -174,9 +180,12 @@ Public Class AircraftEditor
                     strACConfig = Mid(strACConfig, 1, ptr - 1) & "=" & tbCruise.Text & _
                                     Mid(strACConfig, ptr + offset - 1)
                     fCruiseSpeedChanged = False
-                    ' ASCII encoding writes any non-ASCII character in the file as "?".
-                    My.Computer.FileSystem.WriteAllText(strAircraftcfg, strACConfig, False, ASCIIEncoding.ASCII)
+                    ' The file is written back in the encoding it was read with.
+                    My.Computer.FileSystem.WriteAllText(strAircraftcfg, strACConfig, False, enc)
                 End If
+                Catch ex As Exception
+                    MsgBox("Unable to update file ""aircraft.cfg""." & vbCrLf & ex.Message)
+                End Try
             End If
             If myCaller.fModifyAircraft Then
                 If (tbRef.Text <> strRefNo_Old) Then
