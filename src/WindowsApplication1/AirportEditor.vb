@@ -23,8 +23,8 @@ Public Class AirportEditor
     Const AP_SIZE As Int32 = 9
   
     ''' <summary>
-    ''' Set by every applied update and cleared on reload or when a bulk file is selected; it
-    ''' enables Save and the exit prompt.
+    ''' Set by every applied update and cleared on reload, on a successful save or when a bulk
+    ''' file is selected; it enables Save and the exit prompt.
     ''' </summary>
     Private fFileChanged As Boolean = False
     'fields
@@ -173,7 +173,7 @@ Public Class AirportEditor
 
     Private Sub GetAirportList(ByVal fCustom As Boolean)
         Dim strFile As String
-        Dim fnum As StreamReader
+        Dim fnum As StreamReader = Nothing
         Try
             If fCustom Then
                 strFile = "\AirportList-custom.dat"
@@ -202,6 +202,7 @@ Public Class AirportEditor
 
 
         Finally
+            If fnum IsNot Nothing Then fnum.Close()
             ' Reloading always clears the changed flag, even when the read failed.
             fFileChanged = False
         End Try
@@ -222,6 +223,7 @@ Public Class AirportEditor
                 Dim Str As String
                 Dim Idx As Int32
                 Dim nUpdatePos As Int32 = 0
+                alBulkList.Clear()
                 While Not fnum.EndOfStream
                     Str = fnum.ReadLine()
                     Idx = alBulkList.Add(Str)
@@ -232,8 +234,8 @@ Public Class AirportEditor
 
                 End While
 
-                nBulkIndex = -1
-                GetAPFileItem(nUpdatePos + 1)
+                nBulkIndex = nUpdatePos - 1
+                GetAPFileItem(1)
                 Return True
 
             Catch ex As Exception
@@ -294,7 +296,7 @@ Public Class AirportEditor
         Dim nIndex As Int32 = 0 - alAPList.BinarySearch(strICAO & "%") - 1
         If nIndex < 0 OrElse nIndex >= alAPList.Count Then
             nIndex = -1
-        ElseIf Not alAPList.Item(nIndex).startswith(strICAO) Then
+        ElseIf Not alAPList.Item(nIndex).startswith(strICAO & "%") Then
             nIndex = -1
         End If
         Return nIndex
@@ -347,19 +349,23 @@ Public Class AirportEditor
                             strICAO = strTTElems(0)
 
                             nLat = ValidateDDMMmmPos(strTTElems(1), True)
-                            nLon = ValidateDDMMmmPos(strTTElems(2), False)
+                            If Not fError Then nLon = ValidateDDMMmmPos(strTTElems(2), False)
                             ' The fourth field is elevation in feet, possibly followed by a space
                             ' and text; the part before the first space is divided by 3.28 for
                             ' metres. Example: "1234 ft" gives "376.22". Values under 1 m format
                             ' without a leading zero, e.g. ".50", which IsNumeric still accepts.
                             strElevM = Format(Val(Trim(Mid(strTTElems(3), 1, InStr(strTTElems(3) & " ", " ")))) / 3.28, "######.00")
-                            fError = Not IsNumeric(strElevM)
+                            fError = fError Or Not IsNumeric(strElevM)
                             ' Outside bulk-all mode the loop stops on the first usable line so it
                             ' can be shown for editing.
-                            If Not fDoAll Then
+                            If fError Or Not fDoAll Then
                                 Exit While
                             End If
 
+                            strName = Trim(tbName.Text)
+                            strCity = Trim(tbCity.Text)
+                            strRegion = Trim(tbRegion.Text)
+                            strCountry = Trim(tbCountry.Text)
                             If Not UpdateAirportList(ICAO_index) Then Exit While
                             APsReplaced += 1
 
@@ -372,6 +378,7 @@ Public Class AirportEditor
                 ' nBulkIndex + 1 reports a 1-based line number.
                 MsgBox(strAirMessage & "  Error was generated at line " & nBulkIndex + 1 & ".")
                 alBulkList.Clear()
+                fDoAll = False
             ElseIf fDoAll Then
                 MsgBox(CStr(APsReplaced) & " airports updated")
                 fDoAll = False
@@ -476,6 +483,7 @@ Public Class AirportEditor
     End Sub
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnNew.Click
         ClearItems()
+        fNew = True
 
 
         EnableButtons()
@@ -1051,6 +1059,7 @@ Public Class AirportEditor
             strList.Close()
             MsgBox("Updated airport lists saved.")
             myCaller.fAirportListUpdated = True
+            fFileChanged = False
 
         Catch ex As Exception
             MsgBox("Unable to write file """ & strFile & ".dat""." & vbCrLf & ex.Message)
@@ -1061,7 +1070,7 @@ Public Class AirportEditor
     End Sub
     Private Sub btnSaveAndExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         SaveFile(rbCustom.Checked)
-        Me.Close()
+        If Not fFileChanged Then Me.Close()
     End Sub
     Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
         If fFileChanged Then
