@@ -128,8 +128,10 @@ Public Class Arr_Dep
                                     ' of the original, so Mid keeps only the time: "3/10:00" gives
                                     ' 3 and "10:00"; with no slash it gives 1 and the whole value.
                                     nIndex = InStrRev("/" & fpLeg(ADLEG_DEPTIME), "/")
-                                    If nIndex = 0 Then
+                                    If nIndex = 1 Then
                                         nDay = -1
+                                    Else
+                                        nDay = Val(Mid(fpLeg(ADLEG_DEPTIME), 1, nIndex - 2))
                                     End If
                                     fpLeg(ADLEG_DEPTIME) = Mid(fpLeg(ADLEG_DEPTIME), nIndex)
                                     If fpLeg(ADLEG_DEST) = strAirport Then
@@ -250,6 +252,7 @@ Public Class Arr_Dep
                 leg(4) = leg(4) & "..."
             End If
         End If
+        g.Dispose()
         MakeLegString = leg(0)
         For i = 1 To nFields - 1
             If i > leg.GetUpperBound(0) Then Exit For
@@ -288,6 +291,7 @@ Public Class Arr_Dep
                 Loop
                 strAP = Mid(strAP, 1, Len(strAP) - 1)
             End If
+            g.Dispose()
         End If
 
         'Return updated (or not) airport name or city
@@ -332,6 +336,7 @@ Public Class Arr_Dep
             p.StartInfo.FileName = myFile
             p.StartInfo.WindowStyle = ProcessWindowStyle.Normal
             p.Start()
+            p.Dispose()
         Else
             MsgBox("No arrivals or departure s to report.")
         End If
