@@ -29,7 +29,7 @@ Public Class BetterComboBox : Inherits ComboBox
             Dim screenHeight As Integer
 
             'Compute the spaces available
-            If Me.DropDownWidth > Screen.PrimaryScreen.WorkingArea.Width - x - 15 Then
+            If Me.DropDownWidth > Screen.FromControl(Me).WorkingArea.Right - x - 15 Then
                 rect = Me.RectangleToScreen(Me.ClientRectangle)
 
                 height = 0
@@ -47,7 +47,7 @@ Public Class BetterComboBox : Inherits ComboBox
                 End While
 
                 'Compute Y position
-                If height > Screen.PrimaryScreen.WorkingArea.Height - Me.PointToScreen(New Point(0, 0)).Y Then
+                If height > Screen.FromControl(Me).WorkingArea.Bottom - Me.PointToScreen(New Point(0, 0)).Y Then
                     'The list should be above
                     newY = rect.Top - height - 2
                 Else
@@ -56,7 +56,7 @@ Public Class BetterComboBox : Inherits ComboBox
                 End If
 
                 'Compute X position
-                newX = rect.Left - (Me.DropDownWidth - (Screen.PrimaryScreen.WorkingArea.Width - x - 15))
+                newX = rect.Left - (Me.DropDownWidth - (Screen.FromControl(Me).WorkingArea.Right - x - 15))
 
                 'Real code which moves the panel
                 SetWindowPos(m.LParam, IntPtr.Zero, newX, newY, 0, 0, SWP_NOSIZE)
