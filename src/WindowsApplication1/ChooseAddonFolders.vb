@@ -54,16 +54,20 @@ Public Class ChooseAddonFolders
                     Else
                         Dim n As TreeNode = nod.Nodes.Add(strDirPart)
                         Dim blAdd As Boolean = False
-                        For Each str As String In My.Computer.FileSystem.GetDirectories(st)
-                            strDirPart = UCase(Mid(str, InStrRev("\" & str, "\")))
-                            ' Only folders with some subfolder other than SCENERY or TEXTURE get
-                            ' an expand marker. Add-on folders holding just those, or nothing,
-                            ' stay leaves.
-                            blAdd = strDirPart <> "SCENERY" And strDirPart <> "TEXTURE"
-                            If blAdd Then
-                                Exit For
-                            End If
-                        Next
+                        Try
+                            For Each str As String In My.Computer.FileSystem.GetDirectories(st)
+                                strDirPart = UCase(Mid(str, InStrRev("\" & str, "\")))
+                                ' Only folders with some subfolder other than SCENERY or TEXTURE get
+                                ' an expand marker. Add-on folders holding just those, or nothing,
+                                ' stay leaves.
+                                blAdd = strDirPart <> "SCENERY" And strDirPart <> "TEXTURE"
+                                If blAdd Then
+                                    Exit For
+                                End If
+                            Next
+                        Catch exDenied As UnauthorizedAccessException
+                            blAdd = False
+                        End Try
                         If blAdd Then
                             n.Nodes.Add("")
                         End If
@@ -89,7 +93,11 @@ Public Class ChooseAddonFolders
                     If Not (allBrothersChecked) Then Exit Do
                     node = node.NextNode
                 Loop
-                e.Node.Parent.Checked = allBrothersChecked
+                Dim anc As TreeNode = e.Node.Parent
+                Do Until (anc Is Nothing)
+                    anc.Checked = allBrothersChecked
+                    anc = anc.Parent
+                Loop
             End If
         End If
 
