@@ -472,7 +472,7 @@ Public Class CollectAirports
         If My.Computer.FileSystem.DirectoryExists(strFolderx) Then
             For Each strDir In My.Computer.FileSystem.GetDirectories(strFolderx)
                 If myCaller.fAbort Then Exit For
-                If InStr("\AFRI\ASIA\AUST\EURE\EURW\NAMC\NAME\NAMW\OCEN\SAME\", UCase(Mid(strDir, InStrRev("\" & strFolderx, "\") - 1))) = 0 Then
+                If InStr("\AFRI\ASIA\AUST\EURE\EURW\NAMC\NAME\NAMW\OCEN\SAME\", UCase(Mid(strDir, InStrRev("\" & strDir, "\") - 1))) <> 0 Then
                     GetAirports(strDir, "AP*.bgl", False, True)
                 End If
             Next strDir
@@ -913,6 +913,9 @@ Public Class CollectAirports
 
             nAirportCount = 0
             Dim s9() As String = Split(fsrFS9.ReadLine, "|")
+            Do While s9.Length = 1 And Not fsrFS9.EndOfData
+                s9 = Split(fsrFS9.ReadLine, "|")
+            Loop
             If s9(0) = "" Then fsrFS9.ReadLine()
             Dim sX() As String = Split(fsrFSX.ReadLine, "|")
             If sX(0) = "" Then fsrFSX.ReadLine()
