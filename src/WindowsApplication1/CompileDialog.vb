@@ -73,11 +73,7 @@ Public Class CompileDialog
         While dlgSaveAs.ShowDialog = System.Windows.Forms.DialogResult.OK
             strFPFile = dlgSaveAs.FileName
             iIndex = InStrRev("\" & strFPFile, "\")
-            ' Directory without trailing backslash: "C:\T\Traffic_x.bgl" gives "C:\T".
-            strFilePath = Mid(strFPFile, 1, iIndex - 2)
             strFile = Mid(strFPFile, iIndex)
-            ' Save last file path
-            myCaller.strLastTfcFileDir = strFilePath
             If UCase(Mid(strFile, 1, 7)) = "TRAFFIC" Then
                 fVaildFile = True
                 Exit While
@@ -94,6 +90,10 @@ Public Class CompileDialog
         End While
 
         If strFile <> "" Then
+            ' Directory without trailing backslash: "C:\T\Traffic_x.bgl" gives "C:\T".
+            strFilePath = Mid(strFPFile, 1, InStrRev("\" & strFPFile, "\") - 2)
+            ' Save last file path
+            myCaller.strLastTfcFileDir = strFilePath
             ' User selected a file or made changes to the filename, so update the textbox
             tbFile.Text = strFile
         End If
