@@ -65,6 +65,11 @@ Public Class ConvertTrafficFiles
                     strPath = strPath & "\"
                 End If
 
+                If Not My.Computer.FileSystem.DirectoryExists(strPath) Then
+                    tvNode.ForeColor = Color.Gray
+                    Exit Sub
+                End If
+
                 'First add every child folder that has child folder(s) of its own or contains FS9 traffic files
                 For Each strFolderSpec As String In My.Computer.FileSystem.GetDirectories(strPath)
                     ' Prefixing "\" makes InStrRev return one past the last backslash in the
@@ -75,6 +80,7 @@ Public Class ConvertTrafficFiles
                     If strLastItemOfPath = "System Volume Information" Or strLastItemOfPath = "RECYCLER" Then GoTo CheckNextFolder
 
                     'Include folder if has a child folder
+                    Try
                     fIsTrafficFolder = (My.Computer.FileSystem.GetDirectories(strFolderSpec).Count > 0)
 
                     If Not fIsTrafficFolder Then
@@ -83,6 +89,9 @@ Public Class ConvertTrafficFiles
                             If fIsTrafficFolder Then Exit For
                         Next strFileSpec
                     End If
+                    Catch exDir As UnauthorizedAccessException
+                        fIsTrafficFolder = False
+                    End Try
 
                     If fIsTrafficFolder Then
                         tvChild = tvNode.Nodes.Add(strLastItemOfPath)
@@ -130,7 +139,7 @@ CheckNextFolder:
         If Not e.Node.Checked Then
             If e.Node.Parent IsNot Nothing Then
                 ' e.Node is one of the siblings and is unchecked here, so the loop always ends
-                ' False and the parent gets unchecked. Only the direct parent is updated.
+                ' False and the parent gets unchecked. Every higher ancestor is unchecked as well.
                 Dim strSibling As Boolean = False
 
                 'check for any unchecked siblings
@@ -143,6 +152,11 @@ CheckNextFolder:
 
                 'Set parent's checked state to that of child's siblings
                 e.Node.Parent.Checked = strSibling
+                tvn = e.Node.Parent.Parent
+                While tvn IsNot Nothing
+                    tvn.Checked = strSibling
+                    tvn = tvn.Parent
+                End While
 
             End If
         End If
@@ -212,9 +226,9 @@ CheckNextFolder:
 
             strChecked = strChecked & ","
 
-            ' A checked node with no children is treated as a file. An unexpanded folder still has
-            ' its placeholder, so it goes to ExpandDir instead.
-            If tvn.FirstNode Is Nothing Then
+            ' A checked node with no children is treated as a file if a file exists at its path. An
+            ' unexpanded folder still has its placeholder, so it goes to ExpandDir instead.
+            If tvn.FirstNode Is Nothing AndAlso My.Computer.FileSystem.FileExists(GetPath(tvn)) Then
                 If IsFS9TrafficFile(GetPath(tvn)) Then
                     alTrafficFiles.Add(GetPath(tvn))
                 End If
@@ -252,6 +266,10 @@ CheckNextFolder:
 
     Private Function ExpandDir(ByVal strDir As String) As Boolean
 
+        ' A bare "C:" means the current directory on that drive, so a drive root must be
+        ' passed as "C:\".
+        If Len(strDir) = 2 Then strDir = strDir & "\"
+
         ' A length of 3 or less is a drive root ("C:" or "C:\"). Subfolders are longer, so the
         ' prompt appears only once.
         If Len(strDir) <= 3 Then
@@ -260,6 +278,7 @@ CheckNextFolder:
 
         Dim strLastItemOfPath As String
 
+        Try
         For Each strSubDir As String In My.Computer.FileSystem.GetDirectories(strDir)
             strLastItemOfPath = Mid(strSubDir, InStrRev("\" & strSubDir, "\"))
             'Skip System Volume Information and RECYCLER folders
@@ -280,6 +299,8 @@ CheckNextFolder:
         For Each strFile As String In My.Computer.FileSystem.GetFiles(strDir, FileIO.SearchOption.SearchTopLevelOnly, "*.bgl")
             If IsFS9TrafficFile(strFile) Then alTrafficFiles.Add(strFile)
         Next strFile
+        Catch exDir As UnauthorizedAccessException
+        End Try
 
         Return True
 
