@@ -60,9 +60,8 @@ Public Class FPTextEditor
         Dim fpv As Object
 
         If sender Is btnReplace Then
-            ' FindString returns the first item that starts with this text, so a longer line with
-            ' the same start can match.
-            i = myCaller.lbFP.FindString(strCurrentFP)
+            ' FindStringExact returns the first item whose whole text matches this text.
+            i = myCaller.lbFP.FindStringExact(strCurrentFP)
             If i = -1 Then
                 MsgBox("The item passed to the editor has been removed from the Flight Plan List")
                 Exit Sub
@@ -128,6 +127,7 @@ Public Class FPTextEditor
             End If
             If k > 0 Then
                 fpx = Mid(fpx, 1, i - 1) & fps & Mid(fpx, i + j)
+                j = Len(fps)
             End If
             i = i + j
         End While
