@@ -510,7 +510,7 @@ Partial Public Class FlightPlanner
 
         Dim strSourceFileName As String
 
-        CheckForChange()
+        If Not CheckForChange() Then Exit Sub
         ClearAPList()
         If frmConvertTrafficFiles Is Nothing Then frmConvertTrafficFiles = New ConvertTrafficFiles
         frmConvertTrafficFiles.myCaller = Me
