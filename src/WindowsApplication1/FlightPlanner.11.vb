@@ -260,6 +260,7 @@ Partial Public Class FlightPlanner
                 MsgBox("Unable to read airport list." & vbCrLf & ex.Message)
             Finally
                 If Not sr Is Nothing Then sr.Close()
+                If Not objDC Is Nothing Then objDC.Dispose()
             End Try
 
             Exit Sub
