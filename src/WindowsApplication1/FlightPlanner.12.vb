@@ -152,7 +152,7 @@ Partial Public Class FlightPlanner
 
             e.Graphics.DrawString(strTime(4), fnt, oldBrush, intItemLeft + intTabStops(4), intItemTop)
             ' Left-padding to 25 pixels right-aligns field 5.
-            Do Until grfx.MeasureString(strTime(5), fnt).Width >= 25
+            Do Until Trim(strTime(5)) = "" OrElse grfx.MeasureString(strTime(5), fnt).Width >= 25
                 strTime(5) = " " & strTime(5)
             Loop
             e.Graphics.DrawString(strTime(5), fnt, oldBrush, intItemLeft + intTabStops(5), intItemTop)
@@ -423,6 +423,7 @@ Partial Public Class FlightPlanner
         If strItems.GetUpperBound(0) = 3 Then
             nIndex = FindinAPList(strItems(0))
             strAPList = GetAPListItemByIndex(nIndex)
+            If strAPList Is Nothing Then Exit Sub
             strAPList(4) = strItems(1)
             strAPList(5) = strItems(2)
             strAPList(6) = strItems(3)
@@ -715,6 +716,7 @@ Partial Public Class FlightPlanner
         Dim grfx As Graphics, lWidth As Object
         grfx = Me.CreateGraphics
         lWidth = grfx.MeasureString(Trim$(strFP), lbFP.Font).Width
+        grfx.Dispose()
         ' HorizontalExtent only ever grows, so the scroll width always covers the widest plan
         ' saved so far.
         If lWidth > lbFP.HorizontalExtent Then
