@@ -90,6 +90,7 @@ Partial Public Class FlightPlanner
                 Do While grDC.MeasureString(strTemp, My.Forms.FlightPlanner.cbAC.Font).Width < nSize
                     strTemp = " " & strTemp
                 Loop
+                grDC.Dispose()
                 Return strTemp & " - " & Title
             Else
                 Return Title & " (" & Trim(RefNo) & ")"
@@ -367,7 +368,7 @@ Partial Public Class FlightPlanner
         ' Only the first match found from the end is removed.
         If strRefNo.StartsWith("AC#") Then
             ' Deleting Aircraft: strRefNo = "AC#refno,cruisespeed,aircrafttitle " or "AC#refno"
-            strRefNo = Mid(strRefNo, 4)
+            strRefNo = Trim(Split(Mid(strRefNo, 4), ",")(0))
         Else
             ' Deleting Aircraft: strRefNo = refno
             strRefNo = Trim(strRefNo)
@@ -494,8 +495,8 @@ Partial Public Class FlightPlanner
         nCurrentRefNo = CInt("0 ")
         With cbAC
             For nIndex = .Items.Count - 1 To 0 Step -1
-                If CDbl(CType(.Items(nIndex), AircraftList).RefNo & " ") > nCurrentRefNo Then
-                    nCurrentRefNo = CInt(CType(.Items(nIndex), AircraftList).RefNo & " ")
+                If Val(CType(.Items(nIndex), AircraftList).RefNo) > nCurrentRefNo Then
+                    nCurrentRefNo = CInt(Val(CType(.Items(nIndex), AircraftList).RefNo))
                 End If
             Next
         End With
@@ -601,6 +602,7 @@ Partial Public Class FlightPlanner
         objAC.Item = strRefNo & ":  " & strTitle
         ' Widens the drop-down to the widest item plus 10 pixels. It never narrows.
         nLength = CInt(grDC.MeasureString(objAC.Item, cbAC.Font).Width + 10)
+        grDC.Dispose()
         If nLength > cbAC.DropDownWidth Then cbAC.DropDownWidth = nLength
 
         fErrorInList = False
@@ -620,7 +622,7 @@ Partial Public Class FlightPlanner
                 MsgBox("""AC#" & Trim(strRefNo) & """ already exists in the aircraft list.")
                 Exit Do
             End If
-            If strTitle = alAC.Item(nIndex).Title And nIndex <> nSelect Then
+            If objAC.Title = alAC.Item(nIndex).Title And nIndex <> nSelect Then
                 strItem = alAC.Item(nIndex).Title
                 fErrorInList = (nAdd >= 0)
                 If Not fErrorInList Then
@@ -647,6 +649,7 @@ Partial Public Class FlightPlanner
 
         ' Re-sorts and rebinds even after a conflict, so the display always reflects alAC.
         RebindACList(True)
+        If Not fErrorInList And nIndex <> -1 Then nIndex = alAC.IndexOf(objAC)
 
         If fErrorInList Then nIndex = -1
         Return nIndex
