@@ -45,6 +45,7 @@ Partial Public Class FlightPlanner
             MsgBox("Unable to read file ""TimeZone.txt"".  Error occured at line " & i & "." & vbCrLf & ex.Message)
         Finally
             If fr IsNot Nothing Then fr.Close()
+            g.Dispose()
         End Try
 
         Dim strCurrentConfig As String
