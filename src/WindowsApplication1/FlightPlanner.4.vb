@@ -225,6 +225,7 @@ Partial Public Class FlightPlanner
             If strAP <> "" Then
                 If MsgBox(strAP & "  Do you want them added?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then OpenEditAirportList("*", "")
             End If
+            GetFPFile = True
         Catch ex As Exception
             MsgBox("This does not appear to be a valid flight plan file.  Error was generated at line " & _
                    nLine & " in the file." & vbCrLf & ex.Message)
@@ -279,6 +280,7 @@ Partial Public Class FlightPlanner
                 If fAbort Then Exit Function
                 IncProgressBar(Len(strLine))
                 strErrMsg = ""
+                fInvalidLine = False
 
                 If UCase(Mid(strLine, 1, 3)) = "AC#" Then
                     If nLine = 1 And strLine = DUMMY_AC_FILEITEM Then 'this line indicates a compiled aircraft.txt file
@@ -419,7 +421,7 @@ Partial Public Class FlightPlanner
                 ' The inner loop leaves early only on a match. A failed search of the custom file
                 ' falls back once to AirportList.dat, and the loop always ends after the default
                 ' file.
-                If Not frAP.EndOfStream Or strAPListFile = "AirportList.dat" Then Exit Do
+                If GetAirportData IsNot Nothing Or strAPListFile = "AirportList.dat" Then Exit Do
                 ' The custom file reader is closed before the default file is opened in its place.
                 frAP.Close()
                 strAPListFile = "AirportList.dat"
@@ -474,11 +476,13 @@ Partial Public Class FlightPlanner
             lbFP.SelectedIndex = i
             strIn = lbFP.SelectedItem.ToString      'used to avoid needing to duplicate code
             If strIn.StartsWith("AC#") Then
-                ConvertFP9ToX(strIn, nACRefNo, strErrMsg, Application.StartupPath & "\Work\Aircraft_Last.txt", alMissingAP, True, 0, False)
+                ConvertFP9ToX(strIn, nACRefNo, strErrMsg, Application.StartupPath & "\Work\Airports_Last.txt", alMissingAP, True, 0, False)
                 SaveFPListItem(strIn, i)
             End If
             System.Windows.Forms.Application.DoEvents()
             If fAbort Then
+                CloseProgressBar("Convert")
+                lbFP.EndUpdate()
                 Exit Sub
             End If
             IncProgressBar(1)
