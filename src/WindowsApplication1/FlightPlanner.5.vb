@@ -13,6 +13,7 @@ Partial Public Class FlightPlanner
         Dim intLastIDIdx As Integer, intIDIdx As Integer, intItem As Integer, strLeg As String
         Dim strErrMsgInner As String, strICAO As String, strAPLoc As String
         Dim strSepLine As String = "", cnt As Integer
+        Dim fAllOK As Boolean = True
 
         fFound = False
         intLastIDIdx = fp.GetUpperBound(0)
@@ -21,6 +22,7 @@ Partial Public Class FlightPlanner
 
         Do Until intIDIdx > intLastIDIdx
             strSepLine = ""
+            fFound = False
 
             strLeg = vbCrLf & "Leg " & Format(cnt, "00") & ": "
 
@@ -61,12 +63,15 @@ Partial Public Class FlightPlanner
                 Call MakeUniqueList(alMissingAPs, strICAO)
 
             ' Mid(..., 3) drops the leading vbCrLf that the first leg message carries.
-            If strSepLine <> "" Then AddToMessage(Mid(strSepLine, 3), strErrMsg, "Line " & nLine, True)
+            If strSepLine <> "" Then
+                AddToMessage(Mid(strSepLine, 3), strErrMsg, "Line " & nLine, True)
+                fAllOK = False
+            End If
             intIDIdx += 6
             cnt += 1
         Loop
 
-        Return strSepLine = ""
+        Return fAllOK
     End Function
     Private Sub CreateSubset(ByVal fInc As Boolean)
         Dim vAC, strAPList, strAC, strICAO As String, nCnt As Integer, x As Integer
@@ -305,7 +310,8 @@ Partial Public Class FlightPlanner
 
         Catch ex As Exception ' could not save FL file
             MsgBox("Could not complete writing of flight plan file." & vbCrLf & ex.Message)
-            If strCompile <> "" And My.Computer.FileSystem.FileExists(strFile & ".bak") Then
+            If strCompile = "" And My.Computer.FileSystem.FileExists(strFile & ".bak") Then
+                If Not fw Is Nothing Then fw.Close()
                 My.Computer.FileSystem.CopyFile(strFile & ".bak", strFile & strSepParts, True)
             End If
             Call CloseProgressBar("FP file save")
@@ -336,7 +342,6 @@ Partial Public Class FlightPlanner
 
         'save AP file
         Try
-            NewProgressBar(nLenAPList, "Saving airport file", "FP file save")
             Dim str, strFSXAPThisFile, strType, strAPList, strChkFSXAP As String
             Dim nFSXAP_LookupIdx As Integer
 
@@ -345,6 +350,7 @@ Partial Public Class FlightPlanner
             ' in the search finds the end of the last code.
             locAP = 2
             nLenAPList = Len(strAP)
+            NewProgressBar(nLenAPList, "Saving airport file", "FP file save")
             Do Until locAP >= nLenAPList
                 locFile = InStr(Mid(strAP & ",", locAP), ",") 'find next comma
                 strType = Mid(strAP, locAP, locFile - 1)
