@@ -384,9 +384,10 @@ Partial Public Class FlightPlanner
                 nIndex = SaveFPListItem(strFP, -1)
             ElseIf nMode = 0 Then
                 If strCurrentFP <> "" Then
-                    ' FindString matches by prefix, returning the first item that begins with the
-                    ' stored plan text.
-                    nIndex = lbFP.FindString(strCurrentFP)
+                    ' Items may keep trailing blanks from the file; strCurrentFP is trimmed.
+                    For nIndex = lbFP.Items.Count - 1 To 0 Step -1
+                        If Trim(lbFP.Items(nIndex).ToString) = strCurrentFP Then Exit For
+                    Next
                     If nIndex = -1 Then
                         MsgBox("The current flight plan has been removed from the Flight Plan List.", MsgBoxStyle.OkOnly)
                         strCurrentFP = ""
