@@ -54,7 +54,8 @@ Partial Public Class FlightPlanner
             If fErr Then
                 strRes = "Departure time must be entered"
             Else
-                fErr = ValidateUserEnteredTime(strLeg(0), False) = ""
+                strLeg(0) = ValidateUserEnteredTime(strLeg(0), False)
+                fErr = strLeg(0) = ""
                 If Not fErr Then
                     ' Val reads only the leading hour digits, so "13:30" gives 13. With a repeat
                     ' period the hour must be below vREPEAT; -1 lifts the limit.
@@ -123,8 +124,9 @@ Partial Public Class FlightPlanner
             strLeg(5) = Trim(tbAlt.Text)
             fErr = strLeg(5) = ""
             If Not fErr Then
-                strRes = ValidateAltitude(strLeg(5))
-                fErr = strRes <> ""
+                Dim strAltErr As String = ValidateAltitude(strLeg(5))
+                fErr = strAltErr <> ""
+                If fErr Then strRes = strAltErr
             Else
                 strRes = "Altitude for this leg not set"
             End If
@@ -459,14 +461,15 @@ Partial Public Class FlightPlanner
             vH = (InStr(strTime, "/") <> 0) 'Day prefix is not permitted in the editor
             If vH Then
                 strTZ = "Day prefix is not permitted in the editor."
+                MsgBox(strT & " is invalid.  " & strTZ)
+                strTime = ""
             Else
                 If fArr Then
                     ' An arrival may end in a two-character offset starting with + or -.
                     ' strTime(nDP) is zero-based, the second-last character: "1430+1" gives offset
                     ' "+1" and time "1430", and the offset is appended again after validation.
                     nDP = Len(strTime) - 2 'Ends with "-" or "+"
-                    vH = nDP < 0
-                    If Not vH Then
+                    If nDP >= 0 Then
                         If InStr("+-", strTime(nDP)) Then
                             strOffset = Mid(strTime, nDP + 1)
                             strTime = Mid(strTime, 1, nDP)
