@@ -169,6 +169,7 @@ Partial Public Class FlightPlanner
 
                 nRepeat = GetRepeatFromFP(fp(3))
                 nMaxDuration = nRepeat * 60
+                If nRepeat = -1 Then nMaxDuration = 10080
 
                 If nRepeat = 0 Then
                     msg = msg & vbCrLf & "Flight frequency has not been specified or is invalid"
@@ -403,7 +404,7 @@ Partial Public Class FlightPlanner
                             msg = msg & strPrefix & "ATC Callsign field is ""F"" but no flight number is specified"
                         End If
                     ElseIf strTemp = "R" Then
-                        If Trim(fp(j + 1)) = "" Then
+                        If Trim(fp(1)) = "" Then
                             msg = msg & strPrefix & "ATC Callsign field is ""R"" but no aircraft registration number is specified"
                         End If
                     Else
