@@ -28,7 +28,7 @@ Partial Public Class FlightPlanner
             AndAlso (((nLen = 4 And nChar = 2) _
               Or (nLen >= 5 And nChar = 3 And strTime(0) < "6")) _
             And strTime(nChar) < "6") Then
-            TimeValue = Val(Mid(strTime, 1, nChar - 1) * 60 + Val(Mid(strTime, nLen - 1, nChar + 1)))
+            TimeValue = Val(Mid(strTime, 1, nChar - 1) * 60 + Val(Mid(strTime, nChar + 1, 2)))
             ' add day prefix in minutes
             If nDay <> -1 Then TimeValue += 1440 * nDay
             ' nRepeat arrives in hours, or -1 for a plain day; from here on it is in minutes (-1
@@ -41,7 +41,7 @@ Partial Public Class FlightPlanner
             ' A suffix is recognised only in the second-to-last character, so it holds a single
             ' digit; that digit counts whole repeat periods of nRepeat minutes.
             If InStr("+-", strTime(nLen - 2)) Then
-                TimeValue += CInt(Val(strTime(nLen - 1)) * nRepeat)
+                TimeValue += CInt(Val(Mid(strTime, nLen - 1)) * nRepeat)
             End If
         Else
             ' -2500 marks an unparsable time. The success path never returns a negative value.
