@@ -6,6 +6,7 @@ Public Class GetAirportInfo
     Private fr As System.IO.StreamReader = Nothing, fw As System.IO.StreamWriter = Nothing
     Private strAirport As String, strCity As String, strRegion As String, strCountry As String, str As String
     Private nLine As String, strTVN(4) As String, strLine(5) As String, nLevel As Integer, aplist() As String
+    Private tvnParent As TreeNode
 
     Private Sub GetAirportICAO_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim aplist() As String, strTemp As String, strlevel1 As String = "*"
@@ -23,7 +24,7 @@ Public Class GetAirportInfo
                     With TreeView1.Nodes.Add(strTemp)
                         .Nodes.Add("")
                     End With
-                    strlevel1 = strTemp
+                    strlevel1 = aplist(0)
                 End If
             Loop
         Catch exc As Exception
@@ -131,7 +132,7 @@ EarlyLeave:
             nLine = 1
             If GetNextLine() Then
                 nLevel = 0
-                GetCheckedNodes(TreeView1.TopNode)   'get CHECKED records
+                GetCheckedNodes(If(TreeView1.Nodes.Count > 0, TreeView1.Nodes(0), Nothing))   'get CHECKED records
             Else
                 MsgBox(strMsg)
             End If
@@ -152,10 +153,9 @@ EarlyLeave:
     Private Function GetCheckedNodes(ByVal tvn As TreeNode) As Boolean
         Dim fIsChecked As Boolean
         If tvn Is Nothing Then  'no more nodes!
-            If Not fIsChecked AndAlso GetLines(Nothing) Then Return False 'get remaining airport records
             nLevel -= 1
             If nLevel < 0 Then Return True
-            tvn = tvn.Parent.NextNode
+            tvn = tvnParent.NextNode : tvnParent = tvnParent.Parent
         Else    'node isn't null
             If tvn.Checked Then
                 fIsChecked = True
@@ -163,6 +163,7 @@ EarlyLeave:
                 If nLevel = 0 And strTVN(nLevel) = "_Unspecified" Then strTVN(nLevel) = ""
                 If tvn.GetNodeCount(False) > 0 AndAlso tvn.FirstNode.Text <> "" Then    'node has children
                     nLevel += 1 : fIsChecked = False
+                    tvnParent = tvn
                     tvn = tvn.FirstNode
                 Else    'node has no dependent children
                     If GetLines(Nothing) Then   'get relevant data for the node
@@ -186,7 +187,7 @@ EarlyLeave:
         While Not fr.EndOfStream And (strTVN(0) <> strLine(0) Or nLevel >= 1 And strTVN(1) <> strLine(1) Or nLevel >= 2 And strTVN(2) <> strLine(2) Or nLevel >= 3 And strTVN(3) <> strLine(3) Or nLevel >= 4 And strTVN(4) <> strLine(4))    'read lines prior to TreeView group
             If Not GetNextLine() Then Return False 'fatal error...give up
         End While
-        While Not fr.EndOfStream 'read lines for records matching TreeView highest nodes
+        While Not (strTVN(0) <> strLine(0) Or nLevel >= 1 And strTVN(1) <> strLine(1) Or nLevel >= 2 And strTVN(2) <> strLine(2) Or nLevel >= 3 And strTVN(3) <> strLine(3) Or nLevel >= 4 And strTVN(4) <> strLine(4)) 'read lines for records matching TreeView highest nodes
             If tvn Is Nothing Then  'if complete file copy
                 fw.WriteLine(Join(aplist, "|"))
             Else
@@ -220,6 +221,7 @@ EarlyLeave:
                     End With
                 End If
             End If
+            If fr.EndOfStream Then Exit While
             If Not GetNextLine() Then Return False Else If (strTVN(0) <> strLine(0) Or nLevel >= 1 And strTVN(1) <> strLine(1) Or nLevel >= 2 And strTVN(2) <> strLine(2) Or nLevel >= 3 And strTVN(3) <> strLine(3) Or nLevel >= 4 And strTVN(4) <> strLine(4)) Then Exit While
         End While
         Return True
