@@ -33,5 +33,10 @@ Public Class Progress_Bar
     Private Sub btnAbort_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAbort.Click
         myCaller.fAbort = True
     End Sub
+
+    Private Sub Progress_Bar_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        tmrPB.Stop()
+        tmrPB.Dispose()
+    End Sub
 End Class
 End Namespace
