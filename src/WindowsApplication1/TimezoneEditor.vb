@@ -81,7 +81,12 @@ Public Class TimezoneEditor
         Do Until sr.EndOfStream = True
             Application.DoEvents()                      'Allow other events (e.g. clock tick) to occur
 
-            If myCaller.fAbort Then Me.Close()
+            If myCaller.fAbort Then
+                sr.Close()
+                myCaller.CloseProgressBar("EditLocalTime")
+                Me.Close()
+                Exit Sub
+            End If
 
             alTZ.Add(sr.ReadLine)
 
@@ -169,6 +174,7 @@ Public Class TimezoneEditor
         strCountry = lblCountry.Text
         strRegion = lblRegion.Text
         strCity = lblCity.Text
+        fNew = True
 
         'Build the search key from country and region
         strLook = strCountry & "|" & strRegion & "|"
@@ -182,9 +188,9 @@ Public Class TimezoneEditor
         Try
             ' Each record sorts after its own "country|region|" prefix, so the complement of
             ' BinarySearch's result is the first record for this country and region. If no record
-            ' sorts after the key, the index equals alTZ.Count and the lookup throws into the
-            ' Catch below, which returns -1.
-            If alTZ(nindex).startswith(strLook) Then
+            ' sorts after the key, the index equals alTZ.Count, which is returned as the place
+            ' for a new record.
+            If nindex < alTZ.Count AndAlso alTZ(nindex).startswith(strLook) Then
 
                 nIndex_Base = nindex
                 While nindex < alTZ.Count
@@ -201,9 +207,9 @@ Public Class TimezoneEditor
                     If values(TZ_COUNTRY) <> strCountry Or values(TZ_REGION) <> strRegion Or _
                     values(TZ_CITY) > strCity Then
                         ' The city names have passed the wanted city in sort order, so there is no
-                        ' record for this city. The base index is returned, and the form keeps the
-                        ' values of the region's first record.
-                        nindex = nIndex_Base
+                        ' record for this city. The place for a new record is returned, and the form
+                        ' keeps the values of the region's first record.
+                        fNew = True
                         Return nindex
 
                     ElseIf fGetValues And (nindex = nIndex_Base Or values(TZ_CITY) = strCity) Then
@@ -224,7 +230,10 @@ Public Class TimezoneEditor
 
                     ' An exact city match leaves nIndex_Item on that city's own record, distinct
                     ' from nIndex_Base.
-                    If values(TZ_CITY) = strCity Then Return nindex
+                    If values(TZ_CITY) = strCity Then
+                        fNew = False
+                        Return nindex
+                    End If
 
                     nindex += 1
 
@@ -252,8 +261,9 @@ Public Class TimezoneEditor
         ' record is removed.
         If (tbStandard.Text = strTZStandard_Base) And (tbSummer.Text = strTZSummer_Base) Then
             'No changes have been made to items on form
-            If nIndex_Item <> nIndex_Base Then
+            If Not fNew And nIndex_Item <> nIndex_Base Then
                 alTZ.RemoveAt(nIndex_Item)
+                fNew = True
                 fFileChanged = True
             End If
         Else
@@ -273,8 +283,9 @@ Public Class TimezoneEditor
             com(TZ_STANDARD) = tbStandard.Text
             com(TZ_SUMMER) = tbSummer.Text
 
-            If nIndex_Item <> nIndex_Base Then
+            If fNew Then
                 alTZ.Insert(nIndex_Item, Join(com, "|"))
+                fNew = False
             Else
                 alTZ.Item(nIndex_Item) = Join(com, "|")
             End If
@@ -307,9 +318,6 @@ Public Class TimezoneEditor
                 sw.WriteLine(alTZ.Item(i))
             Next
             sw.Close()
-
-            'Write it back to file
-            My.Computer.FileSystem.WriteAllText(strFilename & ".dat", strTZFile, False)
 
             MsgBox("Updated airport list saved.")
             fFileChanged = False
