@@ -4,14 +4,16 @@
 ''' </summary>
 Public Class EditorTests
 
-    ' Loads two aircraft, two airports and one 24-hour plan through the program's own reload path.
-    Private Shared Function Load() As Global.AIFP.AIFP
+    ' Loads two aircraft, two airports (plus any given) and one 24-hour plan (or the given plans)
+    ' through the program's own reload path.
+    Private Shared Function Load(Optional ByVal sPlans As String = "AC#1,G-ABCD,100%,24Hr,IFR,08:00:00,09:15:00,240,F,101,EHAM,10:00:00,11:15:00,240,F,102,EGLL", _
+                                 Optional ByVal sMoreAirports As String = "") As Global.AIFP.AIFP
         Dim f = Ui.MainForm()
         Dim d As String = Path.Combine(Path.GetTempPath(), "aifp_editor")
         Directory.CreateDirectory(d)
         File.WriteAllText(Path.Combine(d, "Aircraft_t.txt"), "AC#1,450,""Boeing 737-800 Test""" & vbCrLf & "AC#2,300,""Fokker 50 Test""" & vbCrLf)
-        File.WriteAllText(Path.Combine(d, "Airports_t.txt"), "EGLL,N51* 28.65000',W000* 27.68000',82" & vbCrLf & "EHAM,N52* 18.50000',E004* 45.87000',-10" & vbCrLf)
-        File.WriteAllText(Path.Combine(d, "Flightplans_t.txt"), "AC#1,G-ABCD,100%,24Hr,IFR,08:00:00,09:15:00,240,F,101,EHAM,10:00:00,11:15:00,240,F,102,EGLL" & vbCrLf)
+        File.WriteAllText(Path.Combine(d, "Airports_t.txt"), "EGLL,N51* 28.65000',W000* 27.68000',82" & vbCrLf & "EHAM,N52* 18.50000',E004* 45.87000',-10" & vbCrLf & sMoreAirports)
+        File.WriteAllText(Path.Combine(d, "Flightplans_t.txt"), sPlans & vbCrLf)
         ' A target version with a path keeps GetPreferredVersion from asking; no aircraft.cfg is read.
         f.sPath_FSX = d
         f.chkTarget_FSX.Checked = True
@@ -128,6 +130,27 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub EditedPlanIsSavedBesideAShorterPlanOfTheSameAircraft()
+        Ui.Run(Sub()
+                   Dim f = Load("AC#1,G-ABCD,100%,24Hr,IFR,07:00:00,08:15:00,240,F,101,EHAM,09:00:00,10:15:00,240,F,102,EDDF,11:00:00,12:30:00,240,F,103,EGLL" & vbCrLf & _
+                                "AC#1,G-ABCD,100%,24Hr,IFR,14:00:00,15:15:00,240,F,201,EHAM,16:00:00,17:15:00,240,F,202,EGLL", _
+                                "EDDF,N50* 02.00000',E008* 34.25000',111" & vbCrLf)
+                   Try
+                       Assert.Contains(",103,EGLL", f.lbFP.Items(0).ToString)
+                       DoubleClickOn(f.lbFP, 0)
+                       DoubleClickOn(f.lbLegs, 1)
+                       TypeIn(f.tbFN, "302")
+                       f.btnLegSave.PerformClick()
+                       f.btnFPSave.PerformClick()
+                       Assert.Equal(2, f.lbFP.Items.Count)
+                       Assert.Contains(",302,EDDF", f.lbFP.Items(0).ToString)
+                   Finally
+                       Clean(f)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub InsertedTouchAndGoLegIsSavedBeforeSelectedLeg()
         Ui.Run(Sub()
                    Dim f = Load()
@@ -170,6 +193,22 @@ Public Class EditorTests
                        Raise(f.chkMon, "OnClick", EventArgs.Empty)
                        Assert.True(f.lbLegs.GetSelected(0))
                    Finally
+                       Clean(f)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ConsolidatedWeeklyPlanTakesLastLegOriginFromEarlierLeg()
+        Ui.Run(Sub()
+                   Dim f = Load("//FSXDAYS=FALSE" & vbCrLf & "AC#1,G-ABCD,100%,Week,IFR,1/08:00:00,1/09:15:00,240,F,101,EHAM,3/10:00:00,3/11:15:00,240,F,102,EGLL")
+                   Try
+                       f.chkConsolidate.Checked = True
+                       DoubleClickOn(f.lbFP, 0)
+                       DoubleClickOn(f.lbLegs, 1)
+                       Assert.Equal("EHAM (Amsterdam)", f.tbOrig.Text)
+                   Finally
+                       f.chkConsolidate.Checked = False
                        Clean(f)
                    End Try
                End Sub)

@@ -31,7 +31,8 @@ Friend Module Ui
                           done.Set()
                       End Try
                   End Sub)
-        done.Wait()
+        ' A body that never returns (an endless loop on the UI thread) fails rather than hangs the run.
+        If Not done.Wait(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("The UI thread did not finish the test body.")
         If err IsNot Nothing Then Throw New Exception(err.ToString, err)
     End Sub
 
