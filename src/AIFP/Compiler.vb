@@ -336,7 +336,7 @@ Module Compiler
 
                 ap.Latitude = BitConverter.ToInt32(data, iDataStart + AP_LAT) * KLAT
                 ap.Longitude = BitConverter.ToInt32(data, iDataStart + AP_LON) * KLON
-                ap.Elevation = BitConverter.ToInt32(data, iDataStart + AP_ELEV)
+                ap.Elevation = BitConverter.ToInt16(data, iDataStart + AP_ELEV)
                 ap.PositionKnown = True
                 ap.Valid = True
 
