@@ -301,9 +301,8 @@ Partial Public Class AIFP
         Dim sInvalid As String = ""
         Dim i As Integer
 
-        ' A title containing commas is split across several fields. The fields are rejoined
-        ' without the commas, so "Boeing, 737" becomes "Boeing 737". A comma followed by a space
-        ' loses its comma but keeps the space.
+        ' A title containing commas is split across several fields, which are rejoined with their
+        ' commas.
         sLine = Split(sAC, ",")
         If sLine(0).StartsWith("AC#", StringComparison.InvariantCultureIgnoreCase) Then
             'Create a new aircraft to add to the list
@@ -315,12 +314,11 @@ Partial Public Class AIFP
 
             'Some aircraft titles have commas in them.  The
             'following code will join a comma separated title
-            'together.  NB.  The input line must not have a comma
-            'and a space after it
+            'together.
             nLine = sLine.GetUpperBound(0)
             If nLine >= 3 Then
                 For i = 3 To nLine
-                    sLine(2) = sLine(2) & sLine(i)
+                    sLine(2) = sLine(2) & "," & sLine(i)
                 Next i
             End If
 
