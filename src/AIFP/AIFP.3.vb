@@ -373,6 +373,9 @@ Partial Public Class AIFP
             End If
             ProgressBar.IncProgressBar_1(1)
             If bAbort Then
+                ProgressBar.CloseProgressBar_1()
+                lbFP.EndUpdate()
+                lbFP.SelectionMode = SelectionMode.MultiExtended
                 Exit Sub
             End If
         Next
