@@ -639,6 +639,7 @@ Partial Public Class AIFP
         Dim sFileNewPart As String = ""
         Dim sFileACRootName As String = ""
         Dim sFileAPRootName As String = ""
+        Dim bWritten As Boolean = True
         ' In aircraft-only mode sPath is the aircraft file itself, and neither the flight plan
         ' file nor the airport file is written.
         If bACOnly Then
@@ -673,7 +674,7 @@ Partial Public Class AIFP
                 lines.Add(ListItemToFileLine_FP(fp, True, True))
             Next
 
-            WriteTextFile_List(sFileNewPart, lines)
+            bWritten = WriteTextFile_List(sFileNewPart, lines)
             Application.DoEvents()
             SetTitleBar(sFileNewPart, False)
         End If
@@ -685,7 +686,7 @@ Partial Public Class AIFP
                 If listUsedAPs Is Nothing OrElse listUsedAPs.BinarySearch(item.ICAO, New AsciiCompare) >= 0 _
                     Then lines.Add(ListItemToFileLine_AP(item))
             Next
-            WriteTextFile_List(sFileAPRootName, lines)
+            bWritten = WriteTextFile_List(sFileAPRootName, lines) AndAlso bWritten
             Application.DoEvents()
         End If
         'ac list file
@@ -711,10 +712,11 @@ Partial Public Class AIFP
             For i = 0 To listACIDs.Count - 1
                 lines.Add(ListItemToFileLine_AC(GetListItemByRefNo_AC(listACIDs.Item(i))))
             Next
-            WriteTextFile_List(sFileACRootName, lines)
+            bWritten = WriteTextFile_List(sFileACRootName, lines) AndAlso bWritten
         End If
-        ' A cancelled file dialog wrote nothing, so it is no save.
-        SaveToFile = Not bAbort AndAlso (bACOnly OrElse sFileNewPart <> "")
+        ' A cancelled file dialog wrote nothing, and a failed write left a file unsaved, so neither
+        ' is a save.
+        SaveToFile = bWritten AndAlso Not bAbort AndAlso (bACOnly OrElse sFileNewPart <> "")
         If SaveToFile Then
             ' A written file set leaves the lists unchanged, as a load does: its aircraft file now
             ' holds any aircraft list loaded since.
