@@ -252,21 +252,19 @@ Partial Public Class AIFP
                 End If
             End If
 
-            If Not bInvalid Then
-                sTime = ValidateDayTime(sTime, True)
-                If sTime <> "" Then
-                    sTime &= sMsg
+            If Not bInvalid Then sTime = ValidateDayTime(sTime, True) Else sTime = ""
+            If sTime <> "" Then
+                sTime &= sMsg
+            Else
+                If bArr Then
+                    sMsg = "Arrival time"
                 Else
-                    If bArr Then
-                        sMsg = "Arrival time"
-                    Else
-                        sMsg = "Departure time"
-                    End If
-                    MsgBox(sMsg & " is invalid.  " & sErr)
-                    sTime = ""
+                    sMsg = "Departure time"
                 End If
-
+                MsgBox(sMsg & " is invalid.  " & sErr)
+                sTime = ""
             End If
+
         End If
 
         Return sTime
