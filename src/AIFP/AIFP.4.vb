@@ -684,7 +684,8 @@ Partial Public Class AIFP
             s = tbDepTime.Text.Trim()
             ' bCheck True means failure from here on. Each later block runs only while it is still
             ' False.
-            bCheck = (ValidateUserEnteredTime(s, False) = "")
+            s = ValidateUserEnteredTime(s, False)
+            bCheck = (s = "")
             If Not bCheck Then
                 'Get the Dep time with no adjustment for date line
                 nTime = TimeValue(s, nRepeat)
