@@ -843,14 +843,14 @@ Module Utilities
                     Else
                         nNextColon += 2
                         ' Without a day prefix, a '+' or '-' right after the last field is
-                        ' followed by one digit, which is multiplied by nRepeat and added.
+                        ' followed by one digit; that signed number times nRepeat is added.
                         ' nNextColon + 2 is the character just past that two-digit field. A weekly
                         ' repeat is counted as one day here.
                         If "+-".IndexOf((sTime & " ").Chars(nNextColon)) >= 0 Then
                             If nRepeat = 10080 Then
                                 nRepeat = 1440
                             End If
-                            nTimeDayMinute += Val(sTime.Chars(nNextColon + 1)) * nRepeat
+                            nTimeDayMinute += Val(sTime.Substring(nNextColon, 2)) * nRepeat
                         End If
                     End If
 
