@@ -51,9 +51,8 @@ Public Class FPTextEditor
         EnableButtons()
     End Sub
     Private Sub FormatFP(ByVal sFP As String)
-        If sFP.StartsWith("AC#", StringComparison.InvariantCultureIgnoreCase) Then
-            ' At least five comma fields are assumed, because the base line reads FP(0) to FP(4)
-            ' without a bounds check.
+        ' A line with fewer than the five base fields is shown as it is.
+        If sFP.StartsWith("AC#", StringComparison.InvariantCultureIgnoreCase) AndAlso Split(sFP, ",").Length >= FPBASE_SIZE Then
             Dim FP() As String = Split(sFP, ",")
 
             Dim i As Integer
