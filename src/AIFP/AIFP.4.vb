@@ -481,7 +481,7 @@ Partial Public Class AIFP
                 End If
             End If
 
-            If s = "" Then nRet = PutItemIntoList_FP(fp, nRet)
+            If s = "" Then nRet = PutItemIntoList_FP(fp, nRet) Else MsgBox(s)
 
             If nRet <> -1 Then
                 ListChanged_LG(-1)
