@@ -65,9 +65,8 @@ Partial Public Class AIFP
             If (MsgBox("WARNING!  The reference numbers in the Aircraft List may no longer match those in the Flight Plan List.  Continue?", vbOKCancel) = vbCancel) Then Exit Sub
         End If
         ' Appending sets this flag, which keeps Save disabled in the Aircraft menu, so Save cannot
-        ' write back to the file the appended list came from.
-        bDisableACSave = bAppend                                    ' do not prompt to re-save if appending
-        GetDataFromFile(sLastACDir, bAppend, TEMPLATE_AIRCRAFT, "", False)
+        ' write back to the file the appended list came from. A cancelled Load leaves it as it was.
+        If GetDataFromFile(sLastACDir, bAppend, TEMPLATE_AIRCRAFT, "", False) OrElse bAppend Then bDisableACSave = bAppend ' do not prompt to re-save if appending
         bNewACList = True                                           ' must reload this list
     End Sub
 
@@ -446,7 +445,7 @@ Partial Public Class AIFP
     Private Sub lbFP_MouseMove(sender As Object, e As MouseEventArgs) Handles lbFP.MouseMove
         Dim nHoverIndex As Integer
         Dim oHoverPoint As New Point(e.X, e.Y)
-        Dim ToolTipFP As New ToolTip
+        Static ToolTipFP As New ToolTip
 
         nHoverIndex = lbFP.IndexFromPoint(oHoverPoint)
 
