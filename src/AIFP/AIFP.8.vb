@@ -187,8 +187,8 @@ Partial Public Class AIFP
 		End If
 		lblETA.Enabled = (tbETA.Text <> "")		' Never show greyed out ETA
 
-		' Val stops at the colon, so only the whole hours of the duration text are compared.
-		If (nRepeat > 0 AndAlso Val(tbDuration.Text) >= CDbl(nRepeat / 2)) Then
+		' Both sides are in minutes.
+		If (nRepeat > 0 AndAlso leg.Duration >= CDbl(nRepeat / 2)) Then
 			MsgBox("The duration of this flight exceeds half the selected repeat period. A return flight is not possible within the selected period.")
 		End If
 
