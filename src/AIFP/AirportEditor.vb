@@ -249,6 +249,11 @@ Public Class AirportEditor
                     chkFS9.Checked = bFS9
                     chkFSX.Checked = bFSX
                 End If
+                sNewIATA = tbIATA.Text.Trim.ToUpper
+                sName = tbName.Text.Trim
+                sCity = tbCity.Text.Trim
+                sRegion = tbRegion.Text.Trim
+                sCountry = tbCountry.Text.Trim
                 If Not UpdateAirportList(nIndex) Then Exit Do
                 nCount += 1
                 If nNextUp >= listICAO.Count Then Exit Do
@@ -433,6 +438,7 @@ Public Class AirportEditor
     End Sub
     Private Sub BtnNew_Click(sender As Object, e As EventArgs) Handles BtnNew.Click
         ClearItems()
+        bNew = True
         EnableControls()
         nIndex_listICAO = -1
     End Sub
@@ -829,9 +835,12 @@ Public Class AirportEditor
                 e.Cancel = True
             ElseIf nResponse = vbYes Then
                 btnSave_Click(Nothing, Nothing)
+                ' A failed save keeps the editor, and its changes, open.
+                e.Cancel = bFileChanged
             End If
         End If
-        ' These run on every close attempt, including a cancelled one.
+        ' These run only when the editor closes.
+        If e.Cancel Then Exit Sub
         AIFP.GetAirportList()
         AIFP.MakeAPIndicesLists()
     End Sub
