@@ -269,10 +269,13 @@ Public Class CollectAircraft
     End Sub
     Private Function SendACItem(ByVal nRefNo As Integer, ByRef sTitle As String, ByVal nAdd As Integer) As String
         Dim sMoves As String = ""
-        ' Entries hold "title,speed", so searching for the bare title normally misses. The
-        ' complement of the result is then the insertion point, where the "title," entry sits if
-        ' it exists.
-        Dim nIdx As Integer = -listAircraft.BinarySearch(sTitle, New AIFP.AsciiCompare) - 1
+        ' Entries hold "title,speed", and a longer title that starts with this one and a blank can
+        ' sort between the title and its entry, so the "title," entry is looked for in turn. If
+        ' none is found, nIdx is left at Count.
+        Dim nIdx As Integer = listAircraft.Count
+        For i As Integer = 0 To listAircraft.Count - 1
+            If listAircraft(i).StartsWith(sTitle & ",", StringComparison.InvariantCultureIgnoreCase) Then nIdx = i : Exit For
+        Next
 
         If nIdx < listAircraft.Count Then
             Dim sAC As String = listAircraft(nIdx)

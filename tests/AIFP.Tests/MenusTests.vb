@@ -58,7 +58,7 @@ Public Class MenusTests
         File.WriteAllText(Path.Combine(sAC, "aircraft.cfg"), String.Join(vbCrLf, {
             "[fltsim.0]", "title=Test B737 Alpha", "atc_id=N100", "atc_heavy=0", "atc_airline=ALPHA",
             "atc_parking_types=GATE", "atc_parking_codes=AAA",
-            "[fltsim.1]", "title=Test B737 Beta", "atc_id=N200", "atc_parking_types=GATE",
+            "[fltsim.1]", "title=Test B737 Alpha Beta", "atc_id=N200", "atc_parking_types=GATE",
             "[general]", "atc_model=B737", "atc_type=BOEING",
             "[reference speeds]", "cruise_speed=450", ""}))
         File.WriteAllText(Path.Combine(sAC, "model", "Model.cfg"), "[models]" & vbCrLf & "normal=b737" & vbCrLf)
@@ -120,7 +120,7 @@ Public Class MenusTests
                        ed.btnUseAC.PerformClick()
                        ed.btnAddAll.PerformClick()
                        Assert.NotEqual(-1, f.GetRefNoByTitle_AC("Test B737 Alpha"))
-                       Assert.NotEqual(-1, f.GetRefNoByTitle_AC("Test B737 Beta"))
+                       Assert.NotEqual(-1, f.GetRefNoByTitle_AC("Test B737 Alpha Beta"))
                    Finally
                        ed.Dispose()
                        MessageBox_NonModal.CloseMsgBox()
@@ -140,7 +140,7 @@ Public Class MenusTests
                    f.sPath_FS9 = sRoot
                    Dim list As New List(Of String)
                    Try
-                       Assert.EndsWith("B737", AircraftCfg.GetAircraftCfgByTitle(list, "Test B737 Beta", "FS9"))
+                       Assert.EndsWith("B737", AircraftCfg.GetAircraftCfgByTitle(list, "Test B737 Alpha Beta", "FS9"))
                        Assert.Equal("", AircraftCfg.GetAircraftCfgByTitle(list, "No Such Aircraft", "FS9"))
                        Assert.Empty(list)
                    Finally
@@ -167,8 +167,9 @@ Public Class MenusTests
                        Assert.Equal(2, dlg.lbAC.Items.Count)
                        dlg.tbRefNo.Text = "5"
                        dlg.btnSaveAll.PerformClick()
-                       Assert.Equal(5, f.GetRefNoByTitle_AC("Test B737 Alpha"))
-                       Assert.Equal(6, f.GetRefNoByTitle_AC("Test B737 Beta"))
+                       ' Listed by title, the longer title comes first.
+                       Assert.Equal(5, f.GetRefNoByTitle_AC("Test B737 Alpha Beta"))
+                       Assert.Equal(6, f.GetRefNoByTitle_AC("Test B737 Alpha"))
                        Assert.Equal(450, f.GetCruiseSpeedByRefNo_AC(6))
                    Finally
                        dlg.Dispose()
@@ -185,7 +186,7 @@ Public Class MenusTests
                    Dim f = Ui.MainForm()
                    Dim sRoot = MakeFS9(), sOldFS9 = f.sPath_FS9
                    f.sPath_FS9 = sRoot
-                   LoadAircraft(f, False, "AC#7,123,""Test B737 Beta""")
+                   LoadAircraft(f, False, "AC#7,123,""Test B737 Alpha Beta""")
                    CollectAircraft.bRestoreCruiseSpeed = True
                    Dim dlg As New CollectAircraft
                    dlg.Show()
@@ -268,7 +269,7 @@ Public Class MenusTests
         File.WriteAllBytes(sFile, b)
         Try
             Assert.True(Compiler.FindACInTrafficFile(sFile, "Test B737 Alpha"))
-            Assert.False(Compiler.FindACInTrafficFile(sFile, "Test B737 Beta"))
+            Assert.False(Compiler.FindACInTrafficFile(sFile, "Test B737 Alpha Beta"))
         Finally
             File.Delete(sFile)
         End Try
