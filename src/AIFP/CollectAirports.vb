@@ -368,7 +368,7 @@ Public Class CollectAirports
         Dim iPlacements As New List(Of Integer)
         Dim aAirportData(9) As String
         Dim listAirportBase As New List(Of String)
-        Dim ifs As FileStream
+        Dim ifs As FileStream = Nothing
         'Get extra data from Addon files
         Dim iTName As Integer
         Dim iElev As Integer
@@ -545,11 +545,14 @@ Public Class CollectAirports
                     Next iGate1
                 End If
             End If
-            ifs.Close()
-            ifs.Dispose()
         Catch ex As Exception
             MsgBox("Unable to extract airport data from """ & sPath & """." & vbCrLf & ex.Message)
             bError = True
+        Finally
+            If ifs IsNot Nothing Then
+                ifs.Close()
+                ifs.Dispose()
+            End If
         End Try
 
         Return (Not (bError Or AIFP.bAbort))
