@@ -443,7 +443,8 @@ Public Class Arr_Dep
 
             Beep()
             ' Opens the file in the program associated with text files.
-            Utilities.ShellOpen(strFileName)
+            Dim pr As Process = Utilities.ShellOpen(strFileName)
+            If pr IsNot Nothing Then pr.Dispose()
 
         Else
 
