@@ -165,7 +165,7 @@ Module AircraftCfg
         ' The list is cleared first, so no lines from a previously read file remain.
         listAircraftCfg.Clear()
         I = listAircraftCfg.Count - 1
-        bSuccess = ReadTextFile_List(sPath_ACFolder & "\aircraft.cfg", listAircraftCfg)
+        bSuccess = ReadTextFile_List(sPath_ACFolder & "\aircraft.cfg", listAircraftCfg, System.Text.Encoding.Default)
 
         Return bSuccess
     End Function
@@ -398,7 +398,7 @@ Module AircraftCfg
                                 ByRef listAircraftCfg As List(Of String)) As Boolean
 
         ' The whole list replaces aircraft.cfg in the given folder.
-        Return WriteTextFile_List(sPath_ACFolder & "\aircraft.cfg", listAircraftCfg)
+        Return WriteTextFile_List(sPath_ACFolder & "\aircraft.cfg", listAircraftCfg, System.Text.Encoding.Default)
     End Function
 End Module
 End Namespace

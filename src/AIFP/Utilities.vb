@@ -414,14 +414,14 @@ Module Utilities
     ''' <param name="listFile"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Friend Function ReadTextFile_List(ByVal sPath As String, ByRef listFile As List(Of String)) As Boolean
+    Friend Function ReadTextFile_List(ByVal sPath As String, ByRef listFile As List(Of String), Optional ByVal enc As System.Text.Encoding = Nothing) As Boolean
         Dim fileIO As StreamReader = Nothing
 
         ReadTextFile_List = False
 
         If My.Computer.FileSystem.FileExists(sPath) Then
             Try
-                fileIO = My.Computer.FileSystem.OpenTextFileReader(sPath, System.Text.Encoding.ASCII)
+                fileIO = My.Computer.FileSystem.OpenTextFileReader(sPath, If(enc, System.Text.Encoding.ASCII))
                 While Not fileIO.EndOfStream
                     ' Lines are appended to whatever listFile already holds, trimmed. listFile
                     ' must not be Nothing. A missing file returns False with no message.
@@ -447,7 +447,7 @@ Module Utilities
     ''' <param name="listFile"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Friend Function WriteTextFile_List(ByVal sPath As String, ByRef listFile As List(Of String)) As Boolean
+    Friend Function WriteTextFile_List(ByVal sPath As String, ByRef listFile As List(Of String), Optional ByVal enc As System.Text.Encoding = Nothing) As Boolean
         Dim fileIO As StreamWriter = Nothing
         Dim sLine As String
 
@@ -455,7 +455,7 @@ Module Utilities
 
         If BackupFile(sPath) Then
             Try
-                fileIO = My.Computer.FileSystem.OpenTextFileWriter(sPath, False, System.Text.Encoding.ASCII)
+                fileIO = My.Computer.FileSystem.OpenTextFileWriter(sPath, False, If(enc, System.Text.Encoding.ASCII))
                 For Each sLine In listFile
                     fileIO.WriteLine(sLine)
                 Next

@@ -56,7 +56,7 @@ Public Class MenusTests
         Directory.CreateDirectory(Path.Combine(sAC, "model"))
         Directory.CreateDirectory(Path.Combine(sAC, "texture"))
         File.WriteAllText(Path.Combine(sAC, "aircraft.cfg"), String.Join(vbCrLf, {
-            "[fltsim.0]", "title=Test B737 Alpha", "atc_id=N100", "atc_heavy=0", "atc_airline=ALPHA",
+            "[fltsim.0]", "title=Test B737 Alpha", "atc_id=N100", "atc_heavy=0", "atc_airline=ÅLPHA",
             "atc_parking_types=GATE", "atc_parking_codes=AAA",
             "[fltsim.1]", "title=Test B737 Alpha Beta", "atc_id=N200", "atc_parking_types=GATE",
             "[general]", "atc_model=B737", "atc_type=BOEING",
@@ -115,6 +115,7 @@ Public Class MenusTests
                        ed.tbSize.Text = "40"
                        Assert.True(CBool(Invoke(ed, "SaveAircraftData")))
                        Assert.Contains("atc_id = N999", File.ReadAllText(Path.Combine(sAC, "aircraft.cfg")))
+                       Assert.Contains("ÅLPHA", File.ReadAllText(Path.Combine(sAC, "aircraft.cfg")))
                        Assert.Equal(40, File.ReadAllBytes(Path.Combine(sAC, "model", "b737.mdl"))(28))
                        Assert.NotEmpty(Directory.GetFiles(sAC, "*.bak"))
                        ed.btnUseAC.PerformClick()
