@@ -342,7 +342,7 @@ Partial Public Class AIFP
             sCurrentFPFile = ""
         End If
 
-        Me.Text = "AI Flight Planner - Version 1.6.00 - " & sCurrentFPFile_TitleBar
+        Me.Text = AIFP_TITLE & " - " & sCurrentFPFile_TitleBar
 
     End Sub
 

@@ -411,9 +411,9 @@ FilesOK:
         listIni.Add("Last FP File=" & sCurrentFPFile)
         listIni.Add("Last FP File - TitleBar=" & sCurrentFPFile_TitleBar)
         listIni.Add("Last Traffic Dir=" & sLastTfcFileDir)
-        ' A fixed literal is stored rather than sLastVersionRun, so any successful save marks the
-        ' files as current.
-        listIni.Add("Last Version Run=1.6.00")  ' Note: this saves the current version only
+        ' The current version is stored rather than sLastVersionRun, so any successful save marks
+        ' the files as current.
+        listIni.Add("Last Version Run=" & AIFP_THIS_VERSION)  ' Note: this saves the current version only
 
         '   form values
         listIni.Add("Target-FS9=" & CStr(chkTarget_FS9.Checked))

@@ -55,7 +55,7 @@ Public Class AutoUpdate
                 MsgBox("The update control file appears to be corrupt.")
                 Exit Try
             End If
-            If New Version(data(0)).CompareTo(New Version("1.6.00")) <= 0 Then Exit Try
+            If New Version(data(0)).CompareTo(New Version(AIFP.AIFP_THIS_VERSION)) <= 0 Then Exit Try
             If Not My.Computer.FileSystem.FileExists(Application.StartupPath & "\" & data(1)) Then
                 If MsgBox("AI Flight Planner Version " & data(0) & " is available.  Do you wish to download it?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     MessageBox_NonModal.MsgBox_NonModal("Downloading " & data(1), 0, -1, False)
