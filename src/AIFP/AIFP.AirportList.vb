@@ -833,7 +833,7 @@ Partial Public Class AIFP
                     If CStr(fp.Level) & "%" <> sPos Then sLeg = sLeg & sRepeatNthTime & "Invalid activity level"
 
                     If asLeg(3).IndexOf("W", StringComparison.InvariantCultureIgnoreCase) >= 0 Then
-                        fp.Repeat = 10080
+                        fp.Repeat = WEEK_IN_MINUTES
 
                     Else
 
@@ -967,11 +967,11 @@ Partial Public Class AIFP
                             ' repeat 1440 gives -1320 + 1440 = 120. Weekly plans add only one day
                             ' unless the arrival text contains "/".
                             If leg.Duration <= 0 Then
-                                If (fp.Repeat <= 1440) OrElse sData1.IndexOf("/") >= 0 Then
+                                If (fp.Repeat <= MINS_DAY) OrElse sData1.IndexOf("/") >= 0 Then
                                     nAdjRepeat = fp.Repeat
 
                                 Else
-                                    nAdjRepeat = 1440
+                                    nAdjRepeat = MINS_DAY
 
                                 End If
 

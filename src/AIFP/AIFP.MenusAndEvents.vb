@@ -700,10 +700,10 @@ Partial Public Class AIFP
                     nRepeat = GetRepeatFromChk()        ' get current repeat period
                     ' Gives the latest allowed arrival: a weekly repeat of 10080 gives 1440, a
                     ' daily repeat of 1440 gives 1440, and a 120-minute repeat gives 120.
-                    If (nRepeat <= 1440) Then           ' if weekly (10080), legal time is 1440; otherwise legal time = nRepeat
+                    If (nRepeat <= MINS_DAY) Then           ' if weekly (10080), legal time is 1440; otherwise legal time = nRepeat
                         nMax = nRepeat                  ' if daily or less, entered ETA must be within repeat period
                     Else
-                        nMax = 1440                     ' must be before midnight of start day
+                        nMax = MINS_DAY                     ' must be before midnight of start day
                     End If
                     nETA = TimeValue(sEnt, nRepeat)
                     If (nETA > nMax) Then               ' if entered arrival beyond the legal time
@@ -717,7 +717,7 @@ Partial Public Class AIFP
                         nETAInv = TimeValue(sEnt, nRepeat)
                         ' Rejected if the time without its day suffix is beyond the repeat period,
                         ' or, for a repeat of a day or less, if a suffix was entered.
-                        If ((nETAInv > nRepeat) OrElse ((nRepeat <= 1440) AndAlso (nCheck > 0) AndAlso (Not tbUserETA.Text.Trim = "+1"))) Then
+                        If ((nETAInv > nRepeat) OrElse ((nRepeat <= MINS_DAY) AndAlso (nCheck > 0) AndAlso (Not tbUserETA.Text.Trim = "+1"))) Then
                             MsgBox("ETA is invalid for the current repeat period")
                             BeginInvoke(New MethodInvoker(Sub() tbUserETA.Focus()))
                             bError = True

@@ -253,7 +253,7 @@ Partial Public Class AIFP
         For i = 0 To lbFP.Items.Count - 1
             Dim FP As FPListItem = CType(lbFP.Items(i), FPListItem)
             ' Only real plans (ACRefNo >= 0) are counted. 1440 minutes is 24 hours.
-            If FP.ACRefNo >= 0 AndAlso FP.Repeat < 1440 Then
+            If FP.ACRefNo >= 0 AndAlso FP.Repeat < MINS_DAY Then
                 Return True
             End If
         Next

@@ -118,7 +118,7 @@ Partial Public Class AIFP
         tbLevel.Text = fp.Level
 
         ' 10080 is the number of minutes in a week (7 * 1440).
-        bCurrentFPWeekRepeat = (fp.Repeat = 10080)
+        bCurrentFPWeekRepeat = (fp.Repeat = WEEK_IN_MINUTES)
         bConsolidate = (bCurrentFPWeekRepeat AndAlso chkConsolidate.Checked)
         If Not ChkRepeat(True, fp.Repeat) Then
             sMsg2 &= vbCrLf & "- has an invalid repeat period (24Hr. assumed)"
@@ -180,7 +180,7 @@ Partial Public Class AIFP
                     ' but none are added to the list.
                     bParsingFailed = True
                     sMsg2 = "refers to an airport (" & destICAO & ") not known to the system or for which the time zone cannot be determined.  It can not be edited using local times."
-                ElseIf fp.Repeat < 1440 Then
+                ElseIf fp.Repeat < MINS_DAY Then
                     'Can't if the FP has a sub-24Hr repeat period
                     bParsingFailed = True
                     sMsg2 = "uses a sub-24hr repeat period and therefore cannot be edited using local time."
@@ -192,8 +192,8 @@ Partial Public Class AIFP
                     nRet = ConsolidateLeg(lg)
                     ' After consolidation the weekday lives in the DOW flags, so the time is cut
                     ' to within one day. Example: 4920 (Wednesday 10:00) becomes 600.
-                    lg.DepTime = lg.DepTime Mod 1440
-                    lg.ArrTime = lg.ArrTime Mod 1440
+                    lg.DepTime = lg.DepTime Mod MINS_DAY
+                    lg.ArrTime = lg.ArrTime Mod MINS_DAY
                 Else
                     nRet = -1
                 End If
@@ -295,7 +295,7 @@ Partial Public Class AIFP
             fp.IFR = 0
         End If
 
-        If fp.Repeat = 10080 Then
+        If fp.Repeat = WEEK_IN_MINUTES Then
             nRepeatLen = 720
         Else
             nRepeatLen = fp.Repeat \ 2
@@ -349,7 +349,7 @@ Partial Public Class AIFP
                     leg = New FPListItem.Leg
                     leg.DepTime = lg.DepTime
                     'If the FP is a week repeat, add a day-code
-                    If fp.Repeat = 10080 And bConsolidating Then leg.DepTime += nDayCode * 1440
+                    If fp.Repeat = WEEK_IN_MINUTES And bConsolidating Then leg.DepTime += nDayCode * MINS_DAY
                     leg.Duration = lg.Duration
                     ' ArrTime is rebuilt from DepTime + Duration, so it can pass the end of the
                     ' repeat period rather than wrap.
@@ -509,14 +509,14 @@ Partial Public Class AIFP
         Dim i As Integer
 
         If fp.ACRefNo > 0 Then
-            If fp.Repeat = 10080 Then
-                nChg *= 1440
+            If fp.Repeat = WEEK_IN_MINUTES Then
+                nChg *= MINS_DAY
                 For i = 0 To fp.Legs.Count - 1
                     ' Adding 10080 before Mod keeps a one-day backward shift non-negative.
                     ' Example: 300 (Sunday 05:00) shifted by -1 gives (300 - 1440 + 10080) Mod
                     ' 10080 = 8940 (Saturday 05:00).
-                    fp.Legs(i).DepTime = (fp.Legs(i).DepTime + nChg + 10080) Mod 10080
-                    fp.Legs(i).ArrTime = (fp.Legs(i).ArrTime + nChg + 10080) Mod 10080
+                    fp.Legs(i).DepTime = (fp.Legs(i).DepTime + nChg + WEEK_IN_MINUTES) Mod WEEK_IN_MINUTES
+                    fp.Legs(i).ArrTime = (fp.Legs(i).ArrTime + nChg + WEEK_IN_MINUTES) Mod WEEK_IN_MINUTES
                 Next
                 Return True
             End If
@@ -697,18 +697,18 @@ Partial Public Class AIFP
                 ' on the day the user typed. The day change is already held in the DOW flags from
                 ' the line above. Example: an adjusted 1530 with an entered 90 gives (1 - 0) *
                 ' 1440 = 1440 off, leaving 90.
-                lg.DepTime -= ((lg.DepTime \ 1440) - (nTime \ 1440)) * 1440
+                lg.DepTime -= ((lg.DepTime \ MINS_DAY) - (nTime \ MINS_DAY)) * MINS_DAY
                 lg.DepTime = NormalizeTime(lg.DepTime, nRepeat)
                 If Not bConsolidate Then
                     ' Non-consolidated week plans keep one list item per day. The departure is
                     ' placed on the first flagged day, e.g. Tuesday (2) 08:00 becomes 480 + 2880 =
                     ' 3360.
-                    If nRepeat > 1440 Then
+                    If nRepeat > MINS_DAY Then
                         For nDay = 0 To 6
                             If lg.DOW(nDay) Then Exit For
                         Next
                         'Adjust for days of the week
-                        lg.DepTime = ((lg.DepTime + nDay * 1440) Mod 10080)
+                        lg.DepTime = ((lg.DepTime + nDay * MINS_DAY) Mod WEEK_IN_MINUTES)
                     End If
 
                     If lbLegs.Items.Count > 1 Then
@@ -746,13 +746,13 @@ Partial Public Class AIFP
 
                 nDay = 0
                 If Not bConsolidate Then
-                    If nRepeat > 1440 Then
+                    If nRepeat > MINS_DAY Then
                         For nDay = 0 To 6
                             If bDOW(nDay) Then Exit For
                         Next
                     End If
                 End If
-                lg.ArrTime = NormalizeTime(AdjustForTimeZone_Time(TimeValue(s, nRepeat) + nDay * 1440, True, lg.Dest_UTCOffset_Std, lg.Dest_UTCOffset_Sum), nRepeat)
+                lg.ArrTime = NormalizeTime(AdjustForTimeZone_Time(TimeValue(s, nRepeat) + nDay * MINS_DAY, True, lg.Dest_UTCOffset_Std, lg.Dest_UTCOffset_Sum), nRepeat)
 
                 If lbLegs.Items.Count > 1 Then
                     If Not bConsolidate Then
@@ -823,7 +823,7 @@ Partial Public Class AIFP
 
         If Not bCheck Then
             currentLeg = lg     ' Mono raises SelectedIndexChanged before a removed row is gone
-            If Not bConsolidate AndAlso nRepeat > 1440 Then
+            If Not bConsolidate AndAlso nRepeat > MINS_DAY Then
                 bDOWs = New List(Of LGListItem)
                 For nDay = 0 To 6
                     If lg.DOW(nDay) Then
@@ -886,7 +886,7 @@ Partial Public Class AIFP
 
         ' A week repeat is judged on a one-day window, so the half-window is 720. The Mod above
         ' still uses the full week.
-        If nRepeat = 10080 Then nRepeat = 1440
+        If nRepeat = WEEK_IN_MINUTES Then nRepeat = MINS_DAY
 
         ' True when nTime2 is at or after the padded nTime1 within half the window, or when nTime1
         ' leads by more than half the window, meaning nTime2 is on the following cycle. Example

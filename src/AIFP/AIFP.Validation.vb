@@ -467,7 +467,7 @@ Partial Public Class AIFP
 
                 If fp.Repeat <= 0 Then sMsgs &= vbNewLine & "Invalid repeat period"
 
-                If fp.Repeat = 10080 Then
+                If fp.Repeat = WEEK_IN_MINUTES Then
                     nRepeat = 720
                 Else
                     nRepeat = fp.Repeat \ 2
@@ -577,7 +577,7 @@ Partial Public Class AIFP
                         ' check for invalid departure times, arrival times and dates
 
                         ' mod leg time to repeat interval if repeating
-                        If fp.Repeat < 1440 AndAlso fp.Repeat > 0 Then
+                        If fp.Repeat < MINS_DAY AndAlso fp.Repeat > 0 Then
                             leg.DepTime = leg.DepTime Mod fp.Repeat
                             leg.ArrTime = leg.ArrTime Mod fp.Repeat
                         End If
@@ -708,8 +708,8 @@ Partial Public Class AIFP
     Private Function ChkRepeat(ByVal bCheck As Boolean, ByVal nRepeat As Integer) As Boolean
 
         ' -2 applies bCheck to every repeat button. Other values are periods in minutes.
-        If nRepeat = 10080 Or nRepeat = -2 Then rbWeek.Checked = bCheck
-        If nRepeat = 1440 Or nRepeat = -2 Then rb24Hr.Checked = bCheck
+        If nRepeat = WEEK_IN_MINUTES Or nRepeat = -2 Then rbWeek.Checked = bCheck
+        If nRepeat = MINS_DAY Or nRepeat = -2 Then rb24Hr.Checked = bCheck
         If nRepeat = 720 Or nRepeat = -2 Then rb12Hr.Checked = bCheck
         If nRepeat = 480 Or nRepeat = -2 Then rb8Hr.Checked = bCheck
         If nRepeat = 360 Or nRepeat = -2 Then rb6Hr.Checked = bCheck
@@ -723,14 +723,14 @@ Partial Public Class AIFP
 
     Public Function GetRepeatFromChk() As Integer
 
-        If rbWeek.Checked Then Return 10080
+        If rbWeek.Checked Then Return WEEK_IN_MINUTES
         If rb1Hr.Checked Then Return 60
         If rb2Hr.Checked Then Return 120
         If rb4Hr.Checked Then Return 240
         If rb6Hr.Checked Then Return 360
         If rb8Hr.Checked Then Return 480
         If rb12Hr.Checked Then Return 720
-        If rb24Hr.Checked Then Return 1440
+        If rb24Hr.Checked Then Return MINS_DAY
 
         ' 0 means no repeat button is checked.
         Return 0
@@ -755,10 +755,10 @@ Partial Public Class AIFP
         Dim nDay As Integer
         Dim i As Integer
 
-        If nRepeat = 10080 Then
+        If nRepeat = WEEK_IN_MINUTES Then
             ' Weekly repeat: the day is the whole days since the start of the week, so 3000 gives
             ' day 2. Otherwise every day is flagged. Flags are only set, never cleared.
-            nDay = nTime \ 1440
+            nDay = nTime \ MINS_DAY
         Else
             nDay = -1
         End If
@@ -796,9 +796,9 @@ Partial Public Class AIFP
 
         ' Integer division truncates toward zero, so a negative time is pushed back one more day
         ' to land in the previous day. For example, -30 becomes -1470, and \ 1440 gives -1.
-        If nTime_ < 0 Then nTime_ -= 1440
+        If nTime_ < 0 Then nTime_ -= MINS_DAY
 
-        delta = nTime_ \ 1440 - nTime \ 1440
+        delta = nTime_ \ MINS_DAY - nTime \ MINS_DAY
 
         For i = 0 To 6
             ' This shifts the day flags by delta days. The +7 keeps Mod non-negative. For example,

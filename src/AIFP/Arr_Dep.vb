@@ -222,8 +222,8 @@ Public Class Arr_Dep
 
                             ' Only weekly plans (10080 minutes = 7 x 1440) are merged. The
                             ' departure time is reduced to a time of day, e.g. 2885 Mod 1440 = 5.
-                            If fp.Repeat = 10080 Then
-                                nTime = disp.DepTime Mod 1440
+                            If fp.Repeat = AIFP.WEEK_IN_MINUTES Then
+                                nTime = disp.DepTime Mod AIFP.MINS_DAY
                                 For nDisp As Integer = 0 To listLegs.Count - 1
                                     If listLegs(nDisp).Dest_ICAO.Equals(disp.Dest_ICAO, StringComparison.InvariantCultureIgnoreCase) Then
                                         If listLegs(nDisp).FN = disp.FN Then
@@ -231,7 +231,7 @@ Public Class Arr_Dep
                                             ' The difference is not wrapped across midnight, so
                                             ' 1439 and 0 are 1439 minutes apart and are not
                                             ' merged.
-                                            nTimeDiff = Math.Abs((listLegs(nDisp).DepTime Mod 1440) - nTime)
+                                            nTimeDiff = Math.Abs((listLegs(nDisp).DepTime Mod AIFP.MINS_DAY) - nTime)
                                             If nTimeDiff <= 2 Then
                                                 If listLegs(nDisp).Duration = disp.Duration Then
                                                     If AIFP.CombineLegDOW(listLegs(nDisp).DOW, disp.DOW) Then

@@ -1330,8 +1330,8 @@ Module Compiler
         If bFSX Then
             ' weekly times are shifted by one day
             If iRepeat = 7 Then
-                nTime -= 1440
-                If nTime < 0 Then nTime += 10080
+                nTime -= AIFP.MINS_DAY
+                If nTime < 0 Then nTime += AIFP.WEEK_IN_MINUTES
             End If
 
             Return CUInt((iRepeat << 24) + (CUInt(nTime / nRepeat * BIT_24) And (BIT_24 - 1)))
@@ -1370,8 +1370,8 @@ Module Compiler
             DecodeAITime = CInt((time And (BIT_24 - 1)) / BIT_24 * nRepeat_M(iRepeat))
 
             If iRepeat = 7 Then
-                DecodeAITime += 1440
-                If DecodeAITime >= 10080 Then DecodeAITime -= 10080
+                DecodeAITime += AIFP.MINS_DAY
+                If DecodeAITime >= AIFP.WEEK_IN_MINUTES Then DecodeAITime -= AIFP.WEEK_IN_MINUTES
             End If
 
             Return DecodeAITime

@@ -74,7 +74,7 @@ Public Class LGListItem
             If AIFP.rbWeek.Checked = True AndAlso AIFP.chkConsolidate.Checked = False Then bIsWeek = True Else bIsWeek = False
             nRepeat = AIFP.GetRepeatFromChk()
             ' A repeat of zero or less falls back to 1440 minutes, one day.
-            If nRepeat <= 0 Then nRepeat = 1440
+            If nRepeat <= 0 Then nRepeat = AIFP.MINS_DAY
             'out to LB
             Return Utilities.FormatTime(DepTime, 0, Orig_UTCOffset_Std, Orig_UTCOffset_Sum, nRepeat, bIsWeek) & vbTab & sICAO _
                 & vbTab & Utilities.FormatTime(DepTime, Duration, Dest_UTCOffset_Std, Dest_UTCOffset_Sum, nRepeat, False) & vbTab & FN & vbTab & sATMO & vbTab & sLvl & vbTab & sFN _
@@ -135,7 +135,7 @@ Public Class FPListItem
 
             ' 10080 minutes is one week; other repeats become whole hours by integer division,
             ' e.g. 1440 -> "24Hr", 90 -> "1Hr".
-            If Repeat = 10080 Then
+            If Repeat = AIFP.WEEK_IN_MINUTES Then
                 sFP &= "Week,"
                 bWkRpt = True
             Else

@@ -839,7 +839,7 @@ Module Utilities
                     ' Return The RepeatTime Increment
                     nTimeDayMinute = nIndexTime(0) * 60 + nIndexTime(1)
                     If nTimeDay >= 0 Then
-                        nTimeDayMinute += 1440 * nTimeDay
+                        nTimeDayMinute += AIFP.MINS_DAY * nTimeDay
                     Else
                         nNextColon += 2
                         ' Without a day prefix, a '+' or '-' right after the last field is
@@ -847,8 +847,8 @@ Module Utilities
                         ' nNextColon + 2 is the character just past that two-digit field. A weekly
                         ' repeat is counted as one day here.
                         If "+-".IndexOf((sTime & " ").Chars(nNextColon)) >= 0 Then
-                            If nRepeat = 10080 Then
-                                nRepeat = 1440
+                            If nRepeat = AIFP.WEEK_IN_MINUTES Then
+                                nRepeat = AIFP.MINS_DAY
                             End If
                             nTimeDayMinute += Val(sTime.Substring(nNextColon, 2)) * nRepeat
                         End If
@@ -910,17 +910,17 @@ Module Utilities
         If Not bShowDay Then
             ' Without bShowDay only the minute of the day is kept, and the day is added back
             ' manually if requested.
-            nTimeMin = nTimeMin Mod 1440
+            nTimeMin = nTimeMin Mod AIFP.MINS_DAY
         End If
 
         nTimeMin = nTimeMin + nAdjust
 
         ' nDays is the period used to split the time. With bShowDay and a weekly repeat, 3706
         ' minutes gives day 2 and 826 minutes, formatted as "2/13:46".
-        If nRepeat <= 1440 Then 'repeat less than a day 
+        If nRepeat <= AIFP.MINS_DAY Then 'repeat less than a day 
             nDays = nRepeat
         Else 'repeat more than 1 day
-            nDays = 1440
+            nDays = AIFP.MINS_DAY
         End If
 
         ' VB's \ truncates toward zero and Mod takes the sign of the dividend, so a negative time
