@@ -37,7 +37,7 @@ Partial Public Class AIFP
 
         Dim sAP, sIndex, sPath As String
         Dim asAP() As String
-        Dim bIAOBeginsWithNum As Boolean
+        Dim bLinesDropped As Boolean
         Dim i As Integer
 
         Dim listIndices_Temp As New List(Of String)
@@ -66,7 +66,7 @@ Partial Public Class AIFP
         listAirports_Temp.Clear()
         If ReadTextFile_List(sPath, listIndices_Temp) Then
 
-            bIAOBeginsWithNum = False
+            bLinesDropped = False
 
             ' Iterating backwards lets RemoveAt drop lines without skipping the next one.
             For i = listIndices_Temp.Count - 1 To 0 Step -1
@@ -83,7 +83,7 @@ Partial Public Class AIFP
                         listAirports_Temp.Add(sAP)
                     Else
                         listIndices_Temp.RemoveAt(i)
-                        bIAOBeginsWithNum = True
+                        bLinesDropped = True
 
                     End If
 
@@ -94,7 +94,7 @@ Partial Public Class AIFP
             listAirports_Temp.Sort(New AsciiCompare())
 
             ' The file is rewritten only when at least one line was dropped.
-            If bIAOBeginsWithNum Then
+            If bLinesDropped Then
 
                 WriteTextFile_List(sPath, listIndices_Temp)
 

@@ -35,25 +35,24 @@ Partial Public Class AIFP
     ' *********************
 
     Private Sub mnuAC_Click(sender As Object, e As EventArgs) Handles mnuAircraft.DropDownOpening
-        Dim bDisable As Boolean
+        Dim bEnable As Boolean
 
-        ' True when the list has items. It is used directly as the Enabled value, despite its
-        ' name.
-        bDisable = (cbAC.Items.Count > 0)                           ' disable "Clear", etc. if no aircraft
+        ' True when the list has items.
+        bEnable = (cbAC.Items.Count > 0)                           ' disable "Clear", etc. if no aircraft
         ' Save needs both an unsaved change and a list that did not come from appending.
         mnuAC_Save.Enabled = (bACListChanged AndAlso (NOT bDisableACSave))
         ' Deleting unused aircraft also needs at least one flight plan to check against.
-        mnuAC_DeleteUnused.Enabled = (bDisable AndAlso (lbFP.Items.Count > 0))
-        mnuAC_Clear.Enabled = bDisable
-        mnuAC_Append.Enabled = bDisable
-        mnuAC_SaveAs.Enabled = bDisable
-        mnuAC_TextEditor.Enabled = bDisable
-        mnuAC_RestoreCruise.Enabled = bDisable
+        mnuAC_DeleteUnused.Enabled = (bEnable AndAlso (lbFP.Items.Count > 0))
+        mnuAC_Clear.Enabled = bEnable
+        mnuAC_Append.Enabled = bEnable
+        mnuAC_SaveAs.Enabled = bEnable
+        mnuAC_TextEditor.Enabled = bEnable
+        mnuAC_RestoreCruise.Enabled = bEnable
 
-        bDisable = (GetSelectedRefNo_AC() <> -1)                    ' disable other menu items if no aircraft selected
-        mnuAC_Modify.Enabled = bDisable
-        mnuAC_DeleteSelected.Enabled = bDisable
-        mnuAC_FindACInTraffic.Enabled = bDisable
+        bEnable = (GetSelectedRefNo_AC() <> -1)                    ' disable other menu items if no aircraft selected
+        mnuAC_Modify.Enabled = bEnable
+        mnuAC_DeleteSelected.Enabled = bEnable
+        mnuAC_FindACInTraffic.Enabled = bEnable
     End Sub
 
     Private Sub mnuAC_Load_Click(sender As Object, e As EventArgs) Handles mnuAC_Load.Click, mnuAC_Append.Click

@@ -30,7 +30,7 @@ Partial Public Class AIFP
     Friend WithEvents lbAP As System.Windows.Forms.ListBox
     Friend WithEvents cbAC As System.Windows.Forms.ComboBox
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Form_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Inits object, binds data, does AIFP.ini file tasks &
         ' set form default values
 

@@ -158,13 +158,10 @@ Module AircraftCfg
     Friend Function GetAircraftCfgByPath(ByVal sPath_ACFolder As String, _
                                          ByRef listAircraftCfg As List(Of String)) As Boolean
         'Read the aircraft.cfg file from given folder into listAircraftCfg
-        Dim I As Integer
         Dim bSuccess As Boolean
 
-        I = listAircraftCfg.Count - 1 'debug
         ' The list is cleared first, so no lines from a previously read file remain.
         listAircraftCfg.Clear()
-        I = listAircraftCfg.Count - 1
         bSuccess = ReadTextFile_List(sPath_ACFolder & "\aircraft.cfg", listAircraftCfg, System.Text.Encoding.Default)
 
         Return bSuccess

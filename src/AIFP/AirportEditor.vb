@@ -826,7 +826,7 @@ Public Class AirportEditor
         SaveFile()
         MessageBox_NonModal.MsgBox_NonModal("Updates saved to ""AirportList.dat"".", 0, 2000, False)
     End Sub
-    Private Sub btnExit_Click(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub Form_Closing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         If btnSave.Enabled And bFileChanged Then
             Dim nResponse As Integer
             '

@@ -240,7 +240,7 @@ Public Class TimezoneEditor
         End If
 
     End Sub
-    Private Sub btnExit_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Select Case btnSave.Enabled And bFileChanged
             Case True
                 Select Case MsgBox("Changes have not yet been saved.  Do you wish to save them?", MsgBoxStyle.YesNoCancel)
