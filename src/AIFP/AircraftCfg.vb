@@ -58,11 +58,11 @@ Module AircraftCfg
 
         Try
             ' A folder is scanned only if it is a directory that is neither hidden nor system.
-            If (CType(My.Computer.FileSystem.GetFileInfo(sDir).Attributes, FileAttributes) _
+            If (My.Computer.FileSystem.GetFileInfo(sDir).Attributes _
               And (FileAttributes.Hidden Or FileAttributes.System Or FileAttributes.Directory)) _
              = FileAttributes.Directory Then
                 For Each sSubDir As String In My.Computer.FileSystem.GetDirectories(sDir, FileIO.SearchOption.SearchTopLevelOnly)
-                    If (CType(My.Computer.FileSystem.GetDirectoryInfo(sSubDir).Attributes, FileAttributes) _
+                    If (My.Computer.FileSystem.GetDirectoryInfo(sSubDir).Attributes _
                       And (FileAttributes.Hidden Or FileAttributes.System)) = 0 Then
                         sFolder = Utilities.GetLastElement(sSubDir)
                         If sFolder.StartsWith("Model", StringComparison.InvariantCultureIgnoreCase) Then
