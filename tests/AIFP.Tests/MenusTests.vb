@@ -454,6 +454,24 @@ Public Class MenusTests
     End Sub
 
     <Fact>
+    Public Sub CancelledAirportListUpdateIsAskedAgainOnRestart()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Invoke(f, "SaveIniFile")
+                   Dim sIni As String = Path.Combine(Application.StartupPath, "AIFP.ini")
+                   Dim sOld As String = File.ReadAllText(sIni)
+                   File.WriteAllText(sIni, sOld.Replace("Last Version Run=1.6.00", "Last Version Run=1.30"))
+                   Try
+                       Dim seen = Answering("Cancel", Sub() Restarted())
+                       Assert.Contains(seen, Function(s) s.Contains("""AirportList.dat"" will now be updated"))
+                       Assert.Contains("Last Version Run=1.30", File.ReadAllText(sIni))
+                   Finally
+                       File.WriteAllText(sIni, sOld)
+                   End Try
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub LastAirportEditVersionSurvivesRestart()
         Ui.Run(Sub()
                    Dim f = Ui.MainForm()
