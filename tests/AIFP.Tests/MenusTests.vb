@@ -406,6 +406,11 @@ Public Class MenusTests
                                            Answering("OK", Sub() ap.btnNext.PerformClick())
                                            Assert.Equal("KSFO", ap.tbICAO.Text)
                                            Assert.Equal("6.10", ap.tbElev.Text)
+                                           ' All rewrites the listed airports from the bulk file and keeps their names.
+                                           Dim listBefore As New List(Of String)(f.listAirportList)
+                                           Answering("OK", Sub() ap.btnDoAll.PerformClick())
+                                           Assert.Contains(f.listAirportList, Function(s) s.StartsWith("United States|California|San Francisco|San Francisco Intl|") AndAlso s.Contains("|KSFO"))
+                                           f.listAirportList.Clear() : f.listAirportList.AddRange(listBefore)
                                            ap.Dispose()
                                            File.Delete(sBulk)
                                        End Sub)
