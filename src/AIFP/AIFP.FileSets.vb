@@ -372,16 +372,13 @@ Partial Public Class AIFP
 
             End If
             ProgressBar.IncProgressBar_1(1)
-            If bAbort Then
-                ProgressBar.CloseProgressBar_1()
-                lbFP.EndUpdate()
-                lbFP.SelectionMode = SelectionMode.MultiExtended
-                Exit Sub
-            End If
+            If bAbort Then Exit For
         Next
         ProgressBar.CloseProgressBar_1()
         lbFP.EndUpdate()
         lbFP.SelectionMode = SelectionMode.MultiExtended
+        ' An abort still closes the progress bar and unfreezes the list, but reports nothing.
+        If bAbort Then Exit Sub
         ListChanged_FP(1)
         ListMissingACsAndAPs(Nothing, usedAPs, Nothing, sMissingAPs)
         If sErrMsg <> "" Then
