@@ -107,15 +107,13 @@ Partial Public Class AIFP
                             End If
 
                             ListItemToFileLine_FP = ListItemToFileLine_FP & "," & leg.Alt & "," & sFN & "," & leg.FN & "," & leg.Dest_ICAO
+                            ' The destination just handled becomes the departure airport for the next
+                            ' leg's local time.
+                            nUTCOffset_Std = leg.Dest_UTCOffset_Std
+                            nUTCOffset_Sum = leg.Dest_UTCOffset_Sum
                         Else
                             'nUTCOffset already contains offset value used for
                             'the previous departure time, which is used as default
-                        End If
-                        ' The destination just handled becomes the departure airport for the next
-                        ' leg's local time.
-                        If sDestICAO <> "" Then
-                            nUTCOffset_Std = leg.Dest_UTCOffset_Std
-                            nUTCOffset_Sum = leg.Dest_UTCOffset_Sum
                         End If
 
                     Next i
