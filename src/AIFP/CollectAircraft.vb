@@ -280,10 +280,8 @@ Public Class CollectAircraft
         If nIdx < listAircraft.Count Then
             Dim sAC As String = listAircraft(nIdx)
 
-            If sAC.StartsWith(sTitle & ",", StringComparison.InvariantCultureIgnoreCase) Then
-                ' The cruise speed is the text after "title,". For example, "X,450" gives 450.
-                AIFP.MakeListItem_AC(nRefNo, CInt(Val(sAC.Substring((sTitle & ",").Length))), sTitle, nAdd, sMoves, bRestoreCruiseSpeed)
-            End If
+            ' The cruise speed is the text after "title,". For example, "X,450" gives 450.
+            AIFP.MakeListItem_AC(nRefNo, CInt(Val(sAC.Substring((sTitle & ",").Length))), sTitle, nAdd, sMoves, bRestoreCruiseSpeed)
 
             Return sMoves
         Else
