@@ -249,11 +249,7 @@ Public Class AirportEditor
                     chkFS9.Checked = bFS9
                     chkFSX.Checked = bFSX
                 End If
-                sNewIATA = tbIATA.Text.Trim.ToUpper
-                sName = tbName.Text.Trim
-                sCity = tbCity.Text.Trim
-                sRegion = tbRegion.Text.Trim
-                sCountry = tbCountry.Text.Trim
+                GetNamesFromForm()
                 If Not UpdateAirportList(nIndex) Then Exit Do
                 nCount += 1
                 If nNextUp >= listICAO.Count Then Exit Do
@@ -669,17 +665,23 @@ Public Class AirportEditor
             End If
             If Not bNotOK Then
                 sICAO = tbICAO.Text.Trim.ToUpper
-                sNewIATA = tbIATA.Text.Trim.ToUpper
-                sName = tbName.Text.Trim
-                sCity = tbCity.Text.Trim
-                sRegion = tbRegion.Text.Trim
-                sCountry = tbCountry.Text.Trim
+                GetNamesFromForm()
                 '
                 UpdateAirportList(nIndex)
             End If
         End If
         '
         EnableControls()
+    End Sub
+    ''' <summary>
+    ''' Takes the IATA code and the name fields that UpdateAirportList writes from the form.
+    ''' </summary>
+    Private Sub GetNamesFromForm()
+        sNewIATA = tbIATA.Text.Trim.ToUpper
+        sName = tbName.Text.Trim
+        sCity = tbCity.Text.Trim
+        sRegion = tbRegion.Text.Trim
+        sCountry = tbCountry.Text.Trim
     End Sub
     ''' <summary>
     ''' nIndex must be the current position of this airport's record in listAirportList, or -1 for a
