@@ -568,6 +568,11 @@ Module Compiler
             ' Make a record for the SECTOR TABLE INDEX
             MakeIndexRecord(nSC_FSType, 0, listSC.Count, nOffset_Index, nOffset_Data)
 
+            ' Make the SECTOR TABLE, which follows the flight plans at nOffset_Data, before the
+            ' file is recreated, so an abort leaves the old traffic file as it was
+            nSize_SC = MakeSectorCrossingTable(listFP, nOffset_Data)
+            If AIFP.bAbort Then Return False
+
             If BackupFile(sTrafficPath) Then
 
                 Dim fiTraffic As New FileInfo(sTrafficPath)
@@ -581,8 +586,6 @@ Module Compiler
                 ReDim bAP(0), bAC(0), bFP(0)
 
                 ' write the SECTOR TABLE to traffic file
-                nSize_SC = MakeSectorCrossingTable(listFP, fsTraffic.Position)
-                If AIFP.bAbort Then Exit Try
                 fsTraffic.Write(bSC, 0, nSize_SC)
 
             Else

@@ -196,6 +196,50 @@ Public Class FilesTests
     End Sub
 
     <Fact>
+    Public Sub CompileAbortedInTheSectorTableKeepsTheOldTrafficFile()
+        Ui.Run(Sub()
+                   Dim f = Ui.MainForm()
+                   Dim d As String = NewDir()
+                   ' Long legs between London and Hong Kong give a sector table that takes a while.
+                   Dim sPlans As String = ""
+                   For i As Integer = 10 To 99
+                       sPlans &= "AC#1,G-AB" & i & ",100%,24Hr,IFR,00:" & i Mod 60 & ",12:00,350,F," & i & ",VHHH,13:00,23:00,350,F," & i & ",EGLL" & vbCrLf
+                   Next
+                   f.GetDataFromFile(WriteSet(d, "_a", sPlans), False, "", "", True)
+                   Dim fps = f.lbFP.Items.Cast(Of Global.AIFP.FPListItem)().ToList()
+                   Dim aps = f.lbAP.Items.Cast(Of Global.AIFP.APListItem)().ToList()
+                   Dim acs = f.cbAC.Items.Cast(Of Global.AIFP.ACListItem)().ToList()
+                   Assert.True(Global.AIFP.Compiler.CompileTrafficFile(d & "\Traffic_a.bgl", fps, aps, acs, False))
+                   Dim before() As Byte = File.ReadAllBytes(d.Replace("\", "/") & "/Traffic_a.bgl")
+                   ' A thread stands in for the Abort button, pressed while the sector crossing table is built.
+                   Dim phase As FieldInfo = GetType(Global.AIFP.ProgressBar).GetField("sPBInform_2", BindingFlags.NonPublic Or BindingFlags.Static)
+                   phase.SetValue(Nothing, "")
+                   Dim running As New Threading.ManualResetEventSlim(False)
+                   Dim done As New Threading.ManualResetEventSlim(False)
+                   Dim abort As New Threading.Thread(Sub()
+                                                         While Not done.IsSet
+                                                             If CStr(phase.GetValue(Nothing)) = "Building Sector Crossing Table" Then f.bAbort = True
+                                                             running.Set()
+                                                         End While
+                                                     End Sub)
+                   abort.Start()
+                   running.Wait()
+                   Dim bCompiled As Boolean
+                   Try
+                       bCompiled = Global.AIFP.Compiler.CompileTrafficFile(d & "\Traffic_a.bgl", fps, aps, acs, False)
+                   Finally
+                       done.Set()
+                       abort.Join()
+                   End Try
+                   Assert.False(bCompiled)
+                   Assert.Equal(before, File.ReadAllBytes(d.Replace("\", "/") & "/Traffic_a.bgl"))
+                   f.bAbort = False
+                   Global.AIFP.ProgressBar.CloseProgressBars()
+                   Ui.ClearLists(f)
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DecompileStopsWithFailureOnAnUnknownSection()
         Ui.Run(Sub()
                    Dim f = Ui.MainForm()
