@@ -163,7 +163,7 @@ Public Class AirportEditor
     Private Sub tbAPFile_LostFocus(sender As Object, e As EventArgs) Handles tbAPFile.LostFocus
         GetBulkUpdateFile(tbAPFile.Text)
     End Sub
-    Private Sub btnSelect_Click(sender As Object, e As EventArgs) Handles tbAPFile.LostFocus, btnSelect.Click
+    Private Sub btnSelect_Click(sender As Object, e As EventArgs) Handles btnSelect.Click
         Dim sDir As String = tbAPFile.Text
         Dim sFile As String
         '
@@ -198,7 +198,6 @@ Public Class AirportEditor
         '
         GetFirstBulkAirport()
         '
-        bFileChanged = False
         EnableControls()
     End Sub
     ''' <summary>
@@ -242,7 +241,9 @@ Public Class AirportEditor
         bFS9 = chkFS9.Checked
         bFSX = chkFSX.Checked
         GetFirstBulkAirport()
-        Do
+        ' No current item means no airport is left to update. Listed airports are stepped over
+        ' unless chkReplace is checked.
+        Do While nIndex_listICAO <> -1
             nIndex = AIFP.GetAirportIndexByICAO(listICAO(nIndex_listICAO))
             If nIndex = -1 Or chkReplace.Checked Then
                 If Not chkFS9.Checked And Not chkFSX.Checked Then
@@ -252,9 +253,9 @@ Public Class AirportEditor
                 GetNamesFromForm()
                 If Not UpdateAirportList(nIndex) Then Exit Do
                 nCount += 1
-                If nNextUp >= listICAO.Count Then Exit Do
-                GetNextAirport(1)
             End If
+            If nNextUp >= listICAO.Count Then Exit Do
+            GetNextAirport(1)
         Loop
         MsgBox(nCount & " airport(s) updated")
         bDoAll = False
@@ -745,6 +746,7 @@ Public Class AirportEditor
             listUpdates.Add(sKey)
             bFileChanged = True
             If fThisIATAChanged Then
+                fThisIATAChanged = False            'the change is written once, for this airport
                 bIATAChanged = True
                 sICAO_IATA = sICAO & "," & sNewIATA
                 ' listICAO_IATA is kept sorted by List.BinarySearch's default string comparison. A

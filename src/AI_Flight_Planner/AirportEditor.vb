@@ -245,7 +245,6 @@ Public Class AirportEditor
             tbAPFile.Text = FlightPlanner.GetLastElement(sPath)
             listBulkAPs.Clear()
             GetBulkUpdateFile(sPath, "")
-            bFileChanged = False
             EnableButtons()
 
         End If
@@ -832,6 +831,7 @@ Public Class AirportEditor
             listUpdates.Add(sAP) : bFileChanged = True
             If fThisIATAChanged Then
 
+                fThisIATAChanged = False
                 bIATAChanged = True
                 sICAO_IATA = sICAO & "," & sNewIATA
                 ' List.BinarySearch returns the complement of the insertion point when the key is

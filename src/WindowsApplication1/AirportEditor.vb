@@ -286,7 +286,6 @@ Public Class AirportEditor
 
             GetBulkUpdateFile(strSelFile, 1)
 
-            fFileChanged = False
             EnableButtons()
         End If
     End Sub

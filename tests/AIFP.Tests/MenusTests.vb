@@ -330,12 +330,18 @@ Public Class MenusTests
                                            Invoke(ap, "GetAirport", "LHR", "IATA", True)
                                            Assert.Equal("EGLL", ap.tbICAO.Text)
                                            ap.tbName.Text = "Heathrow Test"
+                                           ap.tbIATA.Text = "LHX"
                                            Dim msgs = Answering("OK", Sub()
                                                                           ap.btnApply.PerformClick()
                                                                           Invoke(ap, "SaveFile")
                                                                       End Sub)
                                            Assert.Equal({"Airport saved/updated", "Updated airport list saved."}, msgs)
                                            Assert.False(CBool(Field(ap, "bFileChanged")))
+                                           Assert.Contains("EGLL,LHX", File.ReadAllLines(Path.Combine(Application.StartupPath, "ICAO-IATA.dat")))
+                                           ' The next airport applied keeps its own IATA entry as it was.
+                                           Invoke(ap, "GetAirport", "VHHX", "ICAO", True)
+                                           Answering("OK", Sub() ap.btnApply.PerformClick())
+                                           Assert.DoesNotContain(CType(Field(ap, "listICAO_IATA"), List(Of String)), Function(s) s.StartsWith("VHHX,"))
                                            ap.Dispose()
                                            Dim sLine = "United Kingdom|England|London|Heathrow Test|"
                                            Assert.Contains(File.ReadAllLines(Path.Combine(Application.StartupPath, "AirportList.dat")), Function(s) s.StartsWith(sLine))
@@ -397,8 +403,9 @@ Public Class MenusTests
                                            Dim ap As New AirportEditor
                                            ap.Show()
                                            Invoke(ap, "LoadAirportOnStartup", Nothing, EventArgs.Empty)
+                                           ' A path typed in the box is read when the box loses focus, with no file dialog.
                                            ap.tbAPFile.Text = sBulk
-                                           Answering("OK", Sub() Invoke(ap, "GetBulkUpdateFile", sBulk))
+                                           Assert.DoesNotContain("DialogForm", Answering("OK", Sub() Invoke(ap.tbAPFile, "OnLostFocus", EventArgs.Empty), "DialogForm"))
                                            Assert.Equal("KXYY", ap.tbICAO.Text)
                                            Assert.Contains("75", ap.tbLon.Text)
                                            ap.chkReplace.Checked = True
@@ -410,6 +417,16 @@ Public Class MenusTests
                                            Dim listBefore As New List(Of String)(f.listAirportList)
                                            Answering("OK", Sub() ap.btnDoAll.PerformClick())
                                            Assert.Contains(f.listAirportList, Function(s) s.StartsWith("United States|California|San Francisco|San Francisco Intl|") AndAlso s.Contains("|KSFO"))
+                                           ' Reloading the file keeps those updates unsaved, and All then has nothing left to add.
+                                           ap.chkReplace.Checked = False
+                                           Answering("OK", Sub() Invoke(ap, "GetBulkUpdateFile", sBulk))
+                                           Assert.True(ap.btnSave.Enabled)
+                                           Assert.Equal({"All airports in the selected file are already in AirportList.dat.", "0 airport(s) updated"}, Answering("OK", Sub() ap.btnDoAll.PerformClick()))
+                                           ' A code given twice in the file is added once.
+                                           File.WriteAllText(sBulk, sLine.Replace("KZZA", "KXYZ") & vbCrLf & sLine.Replace("KZZA", "KXYZ") & vbCrLf)
+                                           Answering("OK", Sub() Invoke(ap, "GetBulkUpdateFile", sBulk))
+                                           ap.chkFS9.Checked = True
+                                           Assert.Equal({"1 airport(s) updated"}, Answering("OK", Sub() ap.btnDoAll.PerformClick()))
                                            f.listAirportList.Clear() : f.listAirportList.AddRange(listBefore)
                                            ap.Dispose()
                                            File.Delete(sBulk)
