@@ -245,9 +245,8 @@ Public Class FPFindReplace
             If Not AbortIt Then
                 Dim FindText As String = tbFind.Text
                 If FPField = FPBASE_ACREFNO Then
-                    ' This assumes the "AC#" prefix added on LostFocus. Text shorter than three
-                    ' characters makes Substring throw.
-                    FindText = FindText.Substring(3)
+                    ' The "AC#" prefix is added on LostFocus, which an untouched box never has.
+                    If FindText.StartsWith("AC#", StringComparison.InvariantCultureIgnoreCase) Then FindText = FindText.Substring(3)
                 ElseIf FPField = FPBASE_REPEAT And FindText.StartsWith("W") Then
                     ' "Week" is compared as the number 25. Other repeats are read by Val, so
                     ' "12Hr" becomes 12.
@@ -271,7 +270,8 @@ Public Class FPFindReplace
 
                         MatchVal = FileLine(Default_StartAt + FPField)
                         If FPField = FPBASE_ACREFNO Then
-                            MatchVal = MatchVal.Substring(3)
+                            ' A comment line has no "AC#" prefix.
+                            If MatchVal.StartsWith("AC#", StringComparison.InvariantCultureIgnoreCase) Then MatchVal = MatchVal.Substring(3)
                         ElseIf FPField = FPBASE_REPEAT And MatchVal.StartsWith("W") Then
                             MatchVal = CStr(25)
                         End If

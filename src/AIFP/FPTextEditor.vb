@@ -131,9 +131,10 @@ Public Class FPTextEditor
                 End If
             Else
                 ' Segments not starting with AC#, such as ones starting with ";" or "//", get
-                ' ACRefNo -1.
+                ' ACRefNo -1 and keep their own text, in an item of their own.
+                LI = New FPListItem
                 LI.ACRefNo = -1 'what should the ACRefNo to be assigned to the UD? Since we don't know how many AC or GP there are in the tt, we don't know the next ACRefNo
-                LI.ACReg = tbEdit.Text
+                LI.ACReg = tbEdit.Text.Substring(nStart, nEnd - nStart).Trim
             End If
 
             ' -1 means Add, -2 means Insert, and otherwise the selected index is replaced.

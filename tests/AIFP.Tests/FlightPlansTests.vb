@@ -292,6 +292,9 @@ Public Class FlightPlansTests
                    Dim f = LoadSet()
                    Dim frm As New FPFindReplace
                    frm.Show()
+                   frm.cbField.SelectedIndex = 0                       ' AC#, with the find box never entered
+                   frm.btnFindAll.PerformClick()
+                   Assert.DoesNotContain(f.lbFP.SelectedItems.Cast(Of FPListItem), Function(p) p.ACRefNo > 0)
                    frm.cbField.SelectedIndex = 7                       ' Altitude, numeric
                    Assert.True(frm.rbGT.Enabled)
                    frm.rbGT.Checked = True
@@ -357,6 +360,10 @@ Public Class FlightPlansTests
                    frm.btnReplace.PerformClick()
                    Assert.Equal("G-ZZZZ", Plan(f, 0).ACReg)
                    Assert.Equal(6, f.lbFP.Items.Count)
+                   ' A plan and a comment go in as two items, each with its own text.
+                   frm.tbEdit.Text = sShown & vbCrLf & "// note"
+                   frm.btnAdd.PerformClick()
+                   Assert.Equal({"G-AAAA", "// note"}, {Plan(f, 6).ACReg, Plan(f, 7).ACReg})
                    frm.Dispose()
                    Clean(f)
                End Sub)
