@@ -62,6 +62,7 @@ Public Class GetAirportInfo
                                 strTVN(I - nLevel) = strTVN(I)
                             Next : strTVN(I - nLevel) = ""
                         End If
+                        If strTVN(0) = "_Unspecified" Then strTVN(0) = "-" 'the country field of AirportList.dat
                     End If
                     'indent one level for every extra "-" row level in Airportlist.dat
                     nLevel = 4 - nLevel
@@ -160,7 +161,7 @@ EarlyLeave:
             If tvn.Checked Then
                 fIsChecked = True
                 strTVN(nLevel) = tvn.Text
-                If nLevel = 0 And strTVN(nLevel) = "_Unspecified" Then strTVN(nLevel) = ""
+                If nLevel = 0 And strTVN(nLevel) = "_Unspecified" Then strTVN(nLevel) = "-" 'the country field of AirportList.dat
                 If tvn.GetNodeCount(False) > 0 AndAlso tvn.FirstNode.Text <> "" Then    'node has children
                     nLevel += 1 : fIsChecked = False
                     tvnParent = tvn
