@@ -485,8 +485,8 @@ Partial Public Class AIFP
 	' (..meaning it doesn't change, unless it is -1 and no aclistitem is selected.)
 
 		If (nIndex < lbLegs.Items.Count) Then
-			' Index -1 adds the leg, 0 or more replaces that row, and below -1 replaces the
-			' selected row. With no selection nothing is inserted.
+			' Index -1 adds the leg, 0 or more replaces that row, and below -1 (Insert Leg) inserts it
+			' before the selected row. With no selection nothing is inserted.
 			If (nIndex = -1) Then	' Add a new leg to the listbox
 				nIndex = lbLegs.Items.Add(leg)
 			Else

@@ -183,7 +183,7 @@ Partial Public Class AIFP
 
     Friend Function PutItemIntoList_FP(ByRef fp As FPListItem, ByVal nIndex As Integer) As Integer
         ' nIndex = -1 appends. nIndex >= 0 replaces the item at that position. Any value below -1
-        ' replaces the selected item, or appends if nothing is selected.
+        ' (Insert) inserts before the selected item, or appends if nothing is selected.
         If nIndex < lbFP.Items.Count Then
             If nIndex = -1 Then
                 'simple add
