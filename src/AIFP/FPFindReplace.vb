@@ -245,7 +245,7 @@ Public Class FPFindReplace
             If Not AbortIt Then
                 Dim FindText As String = tbFind.Text
                 If FPField = FPBASE_ACREFNO Then
-                    ' The "AC#" prefix is added on LostFocus, which an untouched box never has.
+                    ' LostFocus adds the "AC#" prefix, but a box never entered has none.
                     If FindText.StartsWith("AC#", StringComparison.InvariantCultureIgnoreCase) Then FindText = FindText.Substring(3)
                 ElseIf FPField = FPBASE_REPEAT And FindText.StartsWith("W") Then
                     ' "Week" is compared as the number 25. Other repeats are read by Val, so
